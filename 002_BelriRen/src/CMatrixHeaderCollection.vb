@@ -9,6 +9,8 @@ Partial Friend Class CMatrixHeaderCollection
 
 	Private m_isListChanged As Boolean
 
+	Private m_SapWorkbook As ThisWorkbook
+
 	Private Sub ListChangedEventHandler(sender As Object, e As System.ComponentModel.ListChangedEventArgs) _
 		Handles m_MatrixHeaderData.ListChanged
 		' Set by every ListChanged event, including the reset raised by Clear.

@@ -118,6 +118,19 @@ Public Class CRefEdit
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Follows Excel's selection and sheet changes while the address box has the focus.
+    ''' </summary>
+    Private Sub SinkEvents()
+        AddHandler Globals.ThisWorkbook.Application.SheetSelectionChange, AddressOf ExcelEvent_SheetSelectionChange
+        AddHandler Globals.ThisWorkbook.Application.SheetActivate, AddressOf ExcelEvent_SheetActivate
+    End Sub
+
+    Private Sub UnsinkEvents()
+        RemoveHandler Globals.ThisWorkbook.Application.SheetSelectionChange, AddressOf ExcelEvent_SheetSelectionChange
+        RemoveHandler Globals.ThisWorkbook.Application.SheetActivate, AddressOf ExcelEvent_SheetActivate
+    End Sub
+
     Private Sub btnSelectRange_Click(sender As Object, e As EventArgs) Handles btnSelectRange.Click
         ' ResizeParent must run before the toggle: it reads IsParentMinimized as the old state, so
         ' False here means the dialog is about to shrink.

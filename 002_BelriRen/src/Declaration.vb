@@ -6,6 +6,8 @@ Imports System.Security.Cryptography
 Module Declaration
     'max depth of the ALV tree
     Friend Const MAX_DEPTH As Integer = 8
+    ''' <summary>The tool tip of the dialog that shows the program texts.</summary>
+    Friend SetToolTip As ToolTip
     ''' <summary>
     ''' Retrieve 1 text from the sap system
     ''' </summary>

@@ -3,6 +3,9 @@
 Partial Friend NotInheritable Class Globals
 
     Shared _factory As Microsoft.Office.Tools.Excel.Factory
+    Shared _ThisWorkbook As ThisWorkbook
+    Shared _SAPSheet As SAPSheet
+    Shared _ThisRibbonCollection As ThisRibbonCollection
 
     Private Sub New()
     End Sub

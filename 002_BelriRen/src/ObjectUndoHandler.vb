@@ -11,6 +11,7 @@ Public Enum ObjectDeleteType
     [Structure] = 2
     [Matrix] = 3
     [Line] = 4
+    Keep = 5
 End Enum
 
 ''' <summary>
@@ -26,4 +27,5 @@ Public Enum MatrixHeaderUndoType
     Metadata
     Names
     Released
+    None
 End Enum

@@ -604,13 +604,3 @@ Partial Class SAPRibbon
     End Sub
 
 End Class
-
-Partial Class ThisRibbonCollection
-
-    <System.Diagnostics.DebuggerNonUserCode()> _
-    Friend ReadOnly Property SAPRibbon() As SAPRibbon
-        Get
-            Return Me.GetRibbon(Of SAPRibbon)()
-        End Get
-    End Property
-End Class

@@ -148,6 +148,9 @@ Partial Public NotInheritable Class ThisWorkbook
 
 #Region " Public Interface Workbook - Sperren "
 
+    Private m_Calculation As Excel.XlCalculation
+    Private m_CanRefreshDataAutomaticallyOld As Boolean
+
     ''' <Summary>
     '''   Führt die Workbook-Protection durch. 
     ''' </Summary>
@@ -198,7 +201,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Friend Sub FreezeExcel(ByVal aCanStopRefresh As Boolean)
+    Friend Sub FreezeExcel(Optional ByVal aCanStopRefresh As Boolean = True)
         ' Only the outermost call saves and changes Excel state; nested calls just raise the
         ' count, so every FreezeExcel must be paired with exactly one UnFreezeExcel.
         If Interlocked.Increment(m_freezesCount) = 1 Then

@@ -7,10 +7,6 @@ Imports SAPConsBase.Extensions
 Imports SAPConsBase.Configuration
 Imports SAPConsBase.Logging
 
-<Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObjectAttribute(0),
- Global.System.Security.Permissions.PermissionSetAttribute(Global.System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust"),
- ComClass(),
- System.Runtime.InteropServices.ComVisible(True)>
 Partial Public NotInheritable Class ThisWorkbook
     Inherits Microsoft.Office.Tools.Excel.WorkbookBase
 
@@ -249,7 +245,9 @@ Partial Public NotInheritable Class ThisWorkbook
 
 #Region "Workbook start-up and shutdown"
 
-    Private Sub ThisWorkbook_Startup()
+    Private m_ExcelModeEditor As CExcelEditorModeEventPublisher
+
+    Private Sub ThisWorkbook_Startup() Handles Me.Startup
         Try
             ' Installed first, so work that posts back through the synchronization context
             ' returns to this Excel UI thread.
@@ -300,7 +298,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End Try
     End Sub
 
-    Private Sub ThisWorkbook_Shutdown()
+    Private Sub ThisWorkbook_Shutdown() Handles Me.Shutdown
         Try
             m_Log.Info("Plugin is finishing its work for workbook: " & FullNameURLEncoded)
             m_Log.Info("--------------------------------------------------------------------------------.")
@@ -323,7 +321,7 @@ Partial Public NotInheritable Class ThisWorkbook
 
 #Region "WorkbookActivate/WorkbookDeactivate"
 
-    Private Sub Application_WorkbookActivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
+    Private Sub Application_WorkbookActivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles ThisApplication.WorkbookActivate
         ' Only the home workbook triggers a ribbon refresh and the customer macro. Activating
         ' any other workbook is ignored, as is everything while events are disabled.
         If m_EventsDisabled = False AndAlso Singleton.Instance.IsHomeWorkbook(Wb) Then
@@ -344,7 +342,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub Application_WorkbookDeactivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
+    Private Sub Application_WorkbookDeactivate(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles ThisApplication.WorkbookDeactivate
         If m_EventsDisabled = False AndAlso Singleton.Instance.IsHomeWorkbook(Wb) Then
             Try
                 Try

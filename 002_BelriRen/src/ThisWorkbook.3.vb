@@ -7,15 +7,12 @@ Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 Imports BelriRen.Declaration
 
-<ClassInterface(ClassInterfaceType.None)>
-<Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObject(0)>
-<Microsoft.VisualBasic.ComClass()>
-<ComVisible(True)>
-<System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")>
 Partial Public NotInheritable Class ThisWorkbook
     Inherits Microsoft.Office.Tools.Excel.WorkbookBase
 
-    Private Sub Application_WorkbookBeforeSave(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal SaveAsUI As Boolean, ByRef Cancel As Boolean)
+    Private m_IsSavingInProgress As Boolean
+
+    Private Sub Application_WorkbookBeforeSave(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal SaveAsUI As Boolean, ByRef Cancel As Boolean) Handles ThisApplication.WorkbookBeforeSave
         If m_EventsDisabled Then Exit Sub
 
         If Singleton.Instance.IsHomeWorkbook(Wb) Then
@@ -77,7 +74,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub Application_WorkbookAfterSave(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Success As Boolean)
+    Private Sub Application_WorkbookAfterSave(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Success As Boolean) Handles ThisApplication.WorkbookAfterSave
         If m_EventsDisabled Then Exit Sub
 
         If Singleton.Instance.IsHomeWorkbook(Wb) Then
@@ -100,7 +97,7 @@ Partial Public NotInheritable Class ThisWorkbook
     End Sub
 
     'Add code name when a worksheet is added to the workbook via copy/paste or duplicate command.
-    Private Sub Application_WorkbookNewSheet(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Sh As Object)
+    Private Sub Application_WorkbookNewSheet(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByVal Sh As Object) Handles ThisApplication.WorkbookNewSheet
         If m_EventsDisabled Then Exit Sub
 
         If Singleton.Instance.IsHomeWorkbook(Wb) Then
@@ -142,10 +139,10 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub Application_WorkbookOpen(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook)
+    Private Sub Application_WorkbookOpen(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles ThisApplication.WorkbookOpen
     End Sub
 
-    Private Sub Application_WorkbookBeforeClose(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByRef Cancel As Boolean)
+    Private Sub Application_WorkbookBeforeClose(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook, ByRef Cancel As Boolean) Handles ThisApplication.WorkbookBeforeClose
         If m_EventsDisabled Then Exit Sub
 
         If Singleton.Instance.IsHomeWorkbook(Wb) Then
@@ -166,7 +163,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub DocEventHandler_WorksheetActivate(Sh As Object)
+    Private Sub DocEventHandler_WorksheetActivate(Sh As Object) Handles ThisApplication.SheetActivate
         If m_EventsDisabled Then Exit Sub
 
         Dim currentSheet As Excel.Worksheet = TryCast(Sh, Excel.Worksheet)
@@ -194,7 +191,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub DocEventHandler_WorksheetBeforeRightClick(ByVal Sh As Object, ByVal target As Microsoft.Office.Interop.Excel.Range, ByRef Cancel As Boolean)
+    Private Sub DocEventHandler_WorksheetBeforeRightClick(ByVal Sh As Object, ByVal target As Microsoft.Office.Interop.Excel.Range, ByRef Cancel As Boolean) Handles ThisApplication.SheetBeforeRightClick
         If m_EventsDisabled Then Exit Sub
 
         Dim sheet As Excel.Worksheet = TryCast(Sh, Excel.Worksheet)
@@ -216,7 +213,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub DocEventHandler_WorksheetChange(ByVal Sh As Object, ByVal Target As Excel.Range)
+    Private Sub DocEventHandler_WorksheetChange(ByVal Sh As Object, ByVal Target As Excel.Range) Handles ThisApplication.SheetChange
         If m_EventsDisabled Then Exit Sub
 
         Dim sheet As Excel.Worksheet = TryCast(Sh, Excel.Worksheet)
@@ -243,7 +240,7 @@ Partial Public NotInheritable Class ThisWorkbook
         End If
     End Sub
 
-    Private Sub DocEventHandler_WorksheetSelectionChange(ByVal Sh As Object, ByVal Target As Excel.Range)
+    Private Sub DocEventHandler_WorksheetSelectionChange(ByVal Sh As Object, ByVal Target As Excel.Range) Handles ThisApplication.SheetSelectionChange
         If m_EventsDisabled Then Exit Sub
 
         Dim sheet As Excel.Worksheet = TryCast(Sh, Excel.Worksheet)

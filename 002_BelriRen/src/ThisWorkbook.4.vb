@@ -1,10 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports Microsoft.Office.Interop.Excel
 
-<Global.Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObjectAttribute(0)>
-<ComClass()>
-<ComVisible(True)>
-<Global.System.Security.Permissions.PermissionSet(Global.System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")>
 Partial Public NotInheritable Class ThisWorkbook
     Inherits Microsoft.Office.Tools.Excel.WorkbookBase
 

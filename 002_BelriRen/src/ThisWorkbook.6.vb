@@ -4,7 +4,6 @@ Imports SAPConsBase
 Imports Excel = Microsoft.Office.Interop.Excel
 Imports BelriRen.Globals
 
-<ComClass(), System.Runtime.InteropServices.ComVisible(True)> _
 Partial Public NotInheritable Class ThisWorkbook
 
     ''' <summary>

@@ -1,10 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports SAPConsBase
 
-<Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObjectAttribute(0)>
-<ComClass()>
-<ComVisible(True)>
-<System.Security.Permissions.PermissionSet(System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")>
 Partial Public NotInheritable Class ThisWorkbook
     Inherits Microsoft.Office.Tools.Excel.WorkbookBase
 

@@ -13,10 +13,6 @@ Imports System.Linq
 ''' <remarks>
 ''' Adding project specific attributes to the workbook
 ''' </remarks>
-<Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObject(0)> _
-<ComClass()> _
-<ComVisible(True)> _
-<Global.System.Security.Permissions.PermissionSet(Global.System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
 Partial Public NotInheritable Class ThisWorkbook
     Inherits Microsoft.Office.Tools.Excel.WorkbookBase
 
@@ -94,6 +90,9 @@ Partial Public NotInheritable Class ThisWorkbook
 #End Region
 
 #Region "Context menu"
+
+    Private m_ContextMenuAspect As String
+    Private m_ContextMenuLogonState As Boolean
 
     ''' <summary>
     ''' Creates the context menu
@@ -512,7 +511,7 @@ Partial Public NotInheritable Class ThisWorkbook
     ''' <param name="sender">calling object</param>
     ''' <param name="e">system arguments</param>
     ''' <remarks></remarks>
-    Private Sub ThisWorkbook_Disposed(sender As Object, e As EventArgs)
+    Private Sub ThisWorkbook_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
 
         ' Both caches are emptied on dispose, so nothing from them survives into a later load.
         m_Log.Info("Clearing cache")
@@ -524,6 +523,8 @@ Partial Public NotInheritable Class ThisWorkbook
 #End Region
 
 #Region "Properties"
+
+    Private _SAPConnection As SAPConsBase.ISAPConsConnector
 
     ''' <summary>
     ''' Gets connection object to the R3 system

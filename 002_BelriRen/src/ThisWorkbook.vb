@@ -33,6 +33,9 @@ Partial Public NotInheritable Class ThisWorkbook
 
     Friend WithEvents ThisApplication As Excel.Application
 
+    Private m_SapHelper As Main
+    Private m_EventsDisabled As Boolean
+
 #Region "Designer"
 
     <Global.System.Diagnostics.DebuggerNonUserCode(),
@@ -212,6 +215,8 @@ Partial Public NotInheritable Class ThisWorkbook
         "RLW", "JOB", "NEW", "EDT", "REF", "PVT", "AXL", "AST", "NDM", "PRF",
         "BLD", "SNL", "SET", "HIE", "ATT", "JOI", "SEP", "OBJ", "DEL", "M23"
     }
+
+    Private m_ButtonTexts As IDictionary(Of String, String)
 
     ''' <summary>
     ''' Holds the 26 letters A to Z, in order, and cannot be changed through the read-only wrapper.

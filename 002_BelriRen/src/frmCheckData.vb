@@ -59,6 +59,8 @@ Partial Friend Class frmCheckData
 		MissingPivot
         HeaderRangeCreated
         HeaderRangeNotCreated
+        ObjectDefinesACharNotUsedByAnyFormula
+        FrameDimensionInconclusive
 	End Enum
 
 	Public Enum LogSeverity

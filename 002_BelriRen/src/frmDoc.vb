@@ -1,6 +1,7 @@
 Imports SAPConsBase
 Imports SAPConsBase.Configuration
 Imports Excel = Microsoft.Office.Interop.Excel
+Imports BelriRen.Main
 
 Partial Friend Class frmDoc
 	Private ReadOnly m_ColorIndex As New List(Of Integer)

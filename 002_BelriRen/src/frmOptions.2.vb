@@ -52,6 +52,19 @@ Partial Friend Class frmOptions
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
     End Sub
 
+    ''' <summary>
+    ''' Sets the captions that come from the program texts.
+    ''' </summary>
+    Private Sub RuntimeTexts()
+        Me.Text = Declaration.R3Text("SST")
+        tabSettings.Text = Declaration.R3Text("SST")
+        lblAspect.Text = Declaration.R3Text("ASP")
+        tabHryFormat.Text = Declaration.R3Text("HIE")
+        cmdOK.Text = Declaration.R3Text("OKY")
+        cmdCancel.Text = Declaration.R3Text("CNL")
+        cmdApply.Text = Declaration.R3Text("APL")
+    End Sub
+
 #End Region
 
 #Region "public Methods"

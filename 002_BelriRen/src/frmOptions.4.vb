@@ -15,11 +15,6 @@ Imports SAPConsBase.Configuration
 Partial Friend Class frmOptions
 	Inherits System.Windows.Forms.Form
 
-	Partial Public Class HierarchyColorData
-		Implements INotifyPropertyChanged
-
-		Public Event PropertyChanged As PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
-	End Class
 	
 	#Region "Class COption for current session only"
 	

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.Runtime.InteropServices
 Imports System.Threading
-Imports CJobScheduler
+Imports BelriRen.CJobScheduler
 Imports Microsoft.Office.Interop
 
 Imports SAPConsBase
@@ -11,6 +11,7 @@ Imports SAPConsBase.Logging
 
 Imports SAPR3
 Imports SAPR3.Structures
+Imports BelriRen.Main
 
 Friend Class frmPerformJob
     Private Shared ReadOnly m_Log As ILog = CLogManager.GetLogger(GetType(frmPerformJob))

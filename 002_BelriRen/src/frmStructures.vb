@@ -3,6 +3,7 @@ Imports SAPConsBase.Logging
 Imports SAPConsBase.Configuration
 Imports SAPConsR3
 Imports Excel = Microsoft.Office.Interop.Excel
+Imports BelriRen.StructureHelper
 
 Friend Class frmStructures
 
