@@ -144,7 +144,7 @@ Friend Class CCacheValues
     ''' Unlike AddText, Nothing arguments return UNKNOWN_VALUE instead of throwing. The
     ''' parameter order also differs from AddText: the text type comes before the comp char.
     ''' </summary>
-    Public Function GetText(aCharId As String, aNodeCharId As String, aTextType As TextType, aCompChar As String) As String
+    Public Function GetText(aCharId As String, aNodeCharId As String, aTextType As TextType, Optional aCompChar As String = "") As String
 
         If aCharId Is Nothing Then
             Return UNKNOWN_VALUE

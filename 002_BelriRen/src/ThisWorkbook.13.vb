@@ -104,9 +104,9 @@ Partial Public NotInheritable Class ThisWorkbook
     ''' <summary>
     ''' Ribbon controls and the text id of their label; a label keeps its designer text while the id has no text.
     ''' </summary>
-    Private Function RibbonTextIds() As Dictionary(Of RibbonControl, String)
+    Private Function RibbonTextIds() As Dictionary(Of RibbonComponent, String)
         Dim r As SAPRibbon = Globals.Ribbons.SAPRibbon
-        Return New Dictionary(Of RibbonControl, String) From {
+        Return New Dictionary(Of RibbonComponent, String) From {
             {r.tabSAP, "SAX"}, {r.grpSAP, "SAX"}, {r.grpQAccess, "QAC"}, {r.btnLogon, "LON"}, {r.btnLogoff, "LOF"},
             {r.btnRefresh, "REF"}, {r.btnSettings, "SST"}, {r.mnuOriginOfData, "DOB"}, {r.btnOriginOfDataActiveMatrix, "ATM"},
             {r.btnOriginOfDataCell, "CEL"}, {r.mnuSecurity, "SEC"}, {r.btnSecurityRelease, "RLW"}, {r.btnJobManager, "JOB"},
@@ -125,10 +125,10 @@ Partial Public NotInheritable Class ThisWorkbook
     ''' </summary>
     Private Sub AddRibbonTexts()
         If m_ButtonTexts Is Nothing Then m_ButtonTexts = m_SapHelper.GetTextsForIDs(m_ButtonTextIDs)
-        For Each lEntry As KeyValuePair(Of RibbonControl, String) In RibbonTextIds()
+        For Each lEntry As KeyValuePair(Of RibbonComponent, String) In RibbonTextIds()
             Dim lText As String = Nothing
             If m_ButtonTexts.TryGetValue(lEntry.Value, lText) AndAlso Not lText.EndsWith("TEXT_NOT_FOUND", StringComparison.InvariantCulture) Then
-                CallByName(lEntry.Key, "Label", CallType.Let, lText)
+                lEntry.Key.Label = lText
             End If
         Next
     End Sub
@@ -138,7 +138,7 @@ Partial Public NotInheritable Class ThisWorkbook
     ''' </summary>
     Private Sub AddRibbonIcons()
         Dim r As SAPRibbon = Globals.Ribbons.SAPRibbon
-        For Each lEntry As KeyValuePair(Of RibbonControl, String) In New Dictionary(Of RibbonControl, String) From {
+        For Each lEntry As KeyValuePair(Of RibbonComponent, String) In New Dictionary(Of RibbonComponent, String) From {
                 {r.btnLogon, "logon"}, {r.btnLogoff, "logoff"}, {r.btnWizard, "wizard"}, {r.btnDataMatrixNew, "create"},
                 {r.btnDataMatrixNew2, "create"}, {r.btnDataMatrixChange, "change"}, {r.btnDataMatrixChange2, "change"},
                 {r.btnDataMatrixCheck, "check"}, {r.btnDataMatrixCheck2, "check"}, {r.btnRefresh, "refresh"}, {r.btnAbout, "info"},

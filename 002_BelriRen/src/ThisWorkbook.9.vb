@@ -109,7 +109,7 @@ Partial Public NotInheritable Class ThisWorkbook
 
       Try
         ' Lets Excel repaint the status bar text before the scan starts.
-        Windows.Forms.Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         ' This exits before the names are stored, so a matrix without characteristics is analysed
         ' again on every call.
@@ -215,7 +215,7 @@ AddItem:
         Me.StatusBarText = String.Empty
       End Try
 
-      Windows.Forms.Application.DoEvents()
+      System.Windows.Forms.Application.DoEvents()
     End If
   End Sub
 

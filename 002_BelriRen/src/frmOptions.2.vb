@@ -354,7 +354,7 @@ Partial Friend Class frmOptions
                 Next
                 If colorItem Is Nothing Then
                     ' A level with no stored colour is shown as Transparent.
-                    m_HierarchyColorDataCollection.Add(New HierarchyColorData With {.Level = intLevel, .Color = Color.Transparent})
+                    m_HierarchyColorDataCollection.Add(New HierarchyColorData With {.Level = intLevel, .Color = System.Drawing.Color.Transparent})
                 Else
                     m_HierarchyColorDataCollection.Add(New HierarchyColorData With {.Level = colorItem.Level, .Color = colorItem.Color})
                 End If

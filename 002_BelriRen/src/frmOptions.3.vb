@@ -27,7 +27,7 @@ Partial Friend Class frmOptions
         ' Transparent marks a level without its own colour.
         Dim l_HierarchyColorData As HierarchyColorData
         For Each l_HierarchyColorData In m_HierarchyColorDataCollection
-            l_HierarchyColorData.Color = Color.Transparent
+            l_HierarchyColorData.Color = System.Drawing.Color.Transparent
         Next l_HierarchyColorData
         gridColor.Refresh()
 
