@@ -277,9 +277,9 @@ Namespace Microsoft.Office.Interop.Excel
             ws.m_Book.RaiseSheetChange(New Range(ws, lUndo.Select(Function(u) New CellRect(CInt(u.Item2 \ MaxCols) + 1, CInt(u.Item2 Mod MaxCols) + 1, CInt(u.Item2 \ MaxCols) + 1, CInt(u.Item2 Mod MaxCols) + 1)).ToList()))
         End Sub
 
-        Friend Sub ActivateWorkbook(aBook As Workbook)
-            If m_ActiveWorkbook Is aBook Then Return
-            Dim lOld As Workbook = m_ActiveWorkbook
+        Friend Sub ActivateWorkbook(aBook As Workbook, Optional aRaiseAgain As Boolean = False)
+            If m_ActiveWorkbook Is aBook AndAlso Not aRaiseAgain Then Return
+            Dim lOld As Workbook = If(m_ActiveWorkbook Is aBook, Nothing, m_ActiveWorkbook)
             m_ActiveWorkbook = aBook
             If Not EnableEvents Then Return
             If lOld IsNot Nothing Then

@@ -142,6 +142,11 @@ Namespace Microsoft.Office.Interop.Excel
             m_App.ActivateWorkbook(Me)
         End Sub
 
+        ''' <summary>Raises the activation events again, as Excel does when it shows the window of a workbook it has opened (for the start program).</summary>
+        Public Sub RaiseActivate()
+            m_App.ActivateWorkbook(Me, True)
+        End Sub
+
         ''' <summary>Prints the visible worksheets (From/To count sheets as pages).</summary>
         Public Function PrintOut(Optional From As Object = Nothing, Optional [To] As Object = Nothing, Optional Copies As Object = Nothing, Optional Preview As Object = Nothing, Optional ActivePrinter As Object = Nothing, Optional PrintToFile As Object = Nothing, Optional Collate As Object = Nothing, Optional PrToFileName As Object = Nothing, Optional IgnorePrintAreas As Object = Nothing) As Object
             Dim lSheets As List(Of Worksheet) = m_Sheets.OfType(Of Worksheet)().Where(Function(s) s.Visible = XlSheetVisibility.xlSheetVisible).ToList()

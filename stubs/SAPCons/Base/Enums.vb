@@ -19,13 +19,13 @@ Namespace SAPConsBase
         Medium
         NODE_CHARNAM
         Normal
-        Notext
         Selection
         [Short]
         TEXT_40
         Technical
         ValueId
-        ttNone
+        Notext = None
+        ttNone = None
     End Enum
     <Flags> Public Enum TextTypes
         None = 0
@@ -44,13 +44,13 @@ Namespace SAPConsBase
         FICO
         Hierarchy
         Read
-        RngRF
         SET_values
         [Set]
         SimpleValue
         SingleValue
         ValueSet
         Values
+        RngRF = Attribute
     End Enum
     Public Enum MessageType
         Quiet
@@ -97,9 +97,9 @@ Namespace SAPConsBase
         LazyRequested = 512
         NodeLazy = 1024
         Standard = 2048
-        lcFromSelection = 4096
+        lcFromSelection = Hierarchy
         lcLazy = 8192
-        lcShortcutsOnly = 16384
+        lcShortcutsOnly = Hide
     End Enum
     Public Enum DirectionType
         None = 0
