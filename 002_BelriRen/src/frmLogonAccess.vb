@@ -283,7 +283,7 @@ Friend Class frmLogonAccess
             ' AccessLogonData.Item. The search follows the order of the Controls collections,
             ' which is the designer's add order rather than tab order, so Database is found before
             ' Password and User.
-            If Not String.IsNullOrEmpty(aErrorProvider.GetError(loControl)) Then
+            If loControl.DataBindings.Count > 0 AndAlso Not String.IsNullOrEmpty(aErrorProvider.GetError(loControl)) Then
                 aFirstErrorControl = loControl
                 Return True
             End If

@@ -173,7 +173,6 @@ Partial Class frmLogonR3
         Me.chbSNC.AutoSize = True
         Me.TableLayoutPanel5.SetColumnSpan(Me.chbSNC, 2)
         Me.chbSNC.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.R3LogonDataBindingSource, "IsSNC", True))
-        Me.chbSNC.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.R3LogonDataBindingSource, "IsSNC", True))
         Me.chbSNC.Location = New System.Drawing.Point(3, 150)
         Me.chbSNC.Name = "chbSNC"
         Me.chbSNC.Size = New System.Drawing.Size(231, 17)
@@ -242,7 +241,7 @@ Partial Class frmLogonR3
         'chbSavePassw
         '
         Me.chbSavePassw.AutoSize = True
-        Me.chbSavePassw.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.R3LogonDataBindingSource, "SavePassword", True))
+        Me.chbSavePassw.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.R3LogonDataBindingSource, "SavePassword", True))
         Me.chbSavePassw.Location = New System.Drawing.Point(77, 81)
         Me.chbSavePassw.Name = "chbSavePassw"
         Me.chbSavePassw.Size = New System.Drawing.Size(107, 17)
@@ -342,7 +341,6 @@ Partial Class frmLogonR3
         Me.chbTitleGen.Anchor = System.Windows.Forms.AnchorStyles.Left
         Me.chbTitleGen.AutoSize = True
         Me.chbTitleGen.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.R3LogonDataBindingSource, "CanGenerateName", True))
-        Me.chbTitleGen.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.R3LogonDataBindingSource, "CanGenerateName", True))
         Me.chbTitleGen.Location = New System.Drawing.Point(280, 5)
         Me.chbTitleGen.Name = "chbTitleGen"
         Me.chbTitleGen.Padding = New System.Windows.Forms.Padding(20, 0, 0, 0)

@@ -265,6 +265,8 @@ Friend Class frmLogonR3
         End Property
 
         Public Property CanGenerateName As Boolean
+        ''' <summary>Bound to the hidden check box chbSavePassw; passwords are not saved.</summary>
+        Public Property SavePassword As Boolean
 #Region "PropertyChanged"
         Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
@@ -538,7 +540,7 @@ Friend Class frmLogonR3
     ''' </summary>
     Private Function HasError(ByVal aControl As Control, ByVal aErrorProvider As ErrorProvider, Optional ByRef aFirstErrorControl As Control = Nothing) As Boolean
         For Each lControl As Control In aControl.Controls
-            If Not String.IsNullOrEmpty(aErrorProvider.GetError(lControl)) Then
+            If lControl.DataBindings.Count > 0 AndAlso Not String.IsNullOrEmpty(aErrorProvider.GetError(lControl)) Then
                 aFirstErrorControl = lControl
                 Return True
             ElseIf HasError(lControl, aErrorProvider, aFirstErrorControl) Then
@@ -625,6 +627,9 @@ Friend Class frmLogonR3
 
             R3LogonDataBindingSource.DataSource = m_R3LogonData
 
+            ' A retry after a refused logon sets the data again on the same dialog.
+            m_ConnectionTypeCollection.Clear()
+            cboConnectionType.DataBindings.Clear()
             m_ConnectionTypeCollection.Add(New CLookupData(Of LogonSubtype, String) With {.Key = LogonSubtype.R3, .Value = Declaration.R3Text("LOE", Nothing)})
             m_ConnectionTypeCollection.Add(New CLookupData(Of LogonSubtype, String) With {.Key = LogonSubtype.R3Logon, .Value = Declaration.R3Text("LOB", Nothing)})
 

@@ -98,7 +98,7 @@ Partial Class frmPivot
         '
         Me.chk3D.AutoSize = True
         Me.tlpSettings.SetColumnSpan(Me.chk3D, 2)
-        Me.chk3D.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.OptionsDataBindingSource, "Is3d", True))
+        Me.chk3D.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.OptionsDataBindingSource, "Is3d", True))
         Me.chk3D.Enabled = False
         Me.chk3D.Location = New System.Drawing.Point(3, 106)
         Me.chk3D.Name = "chk3D"
@@ -124,7 +124,7 @@ Partial Class frmPivot
         '
         Me.chkPivotChart.AutoSize = True
         Me.tlpSettings.SetColumnSpan(Me.chkPivotChart, 2)
-        Me.chkPivotChart.DataBindings.Add(New System.Windows.Forms.Binding("CheckState", Me.OptionsDataBindingSource, "IsChart", True))
+        Me.chkPivotChart.DataBindings.Add(New System.Windows.Forms.Binding("Checked", Me.OptionsDataBindingSource, "IsChart", True))
         Me.chkPivotChart.Location = New System.Drawing.Point(3, 56)
         Me.chkPivotChart.Name = "chkPivotChart"
         Me.chkPivotChart.Size = New System.Drawing.Size(88, 17)
