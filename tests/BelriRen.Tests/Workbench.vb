@@ -6,7 +6,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' Starts the workbook through the start program's loader, with a fresh settings folder, and answers the
 ''' dialogs that the program opens.
 ''' </summary>
-Public NotInheritable Class Workbench
+Partial Public NotInheritable Class Workbench
     Implements IDisposable
 
     Public ReadOnly Session As ExcelHost.HostSession
