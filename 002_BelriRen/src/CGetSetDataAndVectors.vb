@@ -212,7 +212,7 @@ Friend NotInheritable Class CGetSetDataAndVectors
         If lResult <> SetDataResultType.AllVectorsUpLoaded AndAlso lResult <> SetDataResultType.AllVectorsTested AndAlso aMatrices IsNot Nothing AndAlso aCallNo < aMatrices.Count Then
             Dim lHeaderMessage As CHeaderMessage = aMatrices(aCallNo).HeaderMessage
             lHeaderMessage.MessageText = aMatrixHeader.MatrixName
-            lHeaderMessage.MessageType = If(lResult = SetDataResultType.PartialUpload, MessageType.Warning, MessageType.ErrorMessage)
+            lHeaderMessage.MessageType = If(lResult = SetDataResultType.PartialUpload, MessageType.Warning, MessageType.Fatal)
             lHeaderMessage.Messages.Add(New CMessage With {.MessageText = aMsgOut, .MessageType = lHeaderMessage.MessageType})
             Dim lIsNew As Boolean
             DirectCast(Globals.ThisWorkbook.GetInstanceOfNonModalForm(GetType(frmMessageLog), lIsNew), frmMessageLog).AddMessages(New CHeaderMessage() {lHeaderMessage})

@@ -233,13 +233,14 @@ Friend Class CStructure
     ''' The current members of each value (hierarchy nodes, set members or the value itself) as key
     ''' formulas, built on aTemplate.
     ''' </summary>
-    Private Function GetMembers(ByVal aAspectId As String, ByVal aChar As CStructureChar, ByVal aTemplate As CSapCellFormula) As List(Of CSapCellFormula)
+    Private Function GetMembers(ByVal aAspectId As String, ByVal aChar As CStructureChar, ByVal aTemplate As CSapCellFormula, Optional ByVal aTextType As TextType = TextType.None) As List(Of CSapCellFormula)
         Dim lMembers As New List(Of CSapCellFormula)
         For Each lValue As CStructureCharValue In aChar.Values
             Dim lDeps As List(Of CCharIdValueId) = GetDependencies(lValue)
             If IsHierarchy(lValue.ObjectType) Then
                 Dim lLevel As Integer = -1
-                For Each lLine As CHryValue In Globals.ThisWorkbook.SAPConnection.HierarchyValues(aAspectId, aChar.CharId, lValue.Value, lDeps, TextType.None, False)
+                For Each lLine As CHryValue In Globals.ThisWorkbook.SAPConnection.HierarchyValues(aAspectId, aChar.CharId, lValue.Value, lDeps, aTextType, False)
+                    If aTextType <> TextType.None Then Globals.ThisWorkbook.LocalCache.AddText(If(String.IsNullOrEmpty(lLine.NodeCharId), aChar.CharId, lLine.NodeCharId), lLine.Value, aTemplate.CompoundChar, lLine.ValueDesc, aTextType)
                     If Not String.IsNullOrEmpty(lValue.SubValue) Then
                         If lLevel < 0 AndAlso lLine.Value = lValue.SubValue Then
                             lLevel = lLine.HierLevel
@@ -263,7 +264,8 @@ Friend Class CStructure
                 lFormula.ValueId = lValue.Value
                 lMembers.Add(lFormula)
             Else
-                For Each lLine As CValue In Globals.ThisWorkbook.SAPConnection.SetValues(aAspectId, aChar.CharId, lValue.Value, lDeps, TextType.None)
+                For Each lLine As CValue In Globals.ThisWorkbook.SAPConnection.SetValues(aAspectId, aChar.CharId, lValue.Value, lDeps, aTextType)
+                    If aTextType <> TextType.None Then Globals.ThisWorkbook.LocalCache.AddText(aChar.CharId, lLine.ValueId, aTemplate.CompoundChar, lLine.Description, aTextType)
                     Dim lFormula As CSapCellFormula = DirectCast(aTemplate.Clone(), CSapCellFormula)
                     lFormula.ValueId = lLine.ValueId
                     lMembers.Add(lFormula)
@@ -287,7 +289,7 @@ Friend Class CStructure
         Dim lTemplate As CSapCellFormula = CSapCellFormula.ParseFormula(CStr(lKeyCells(0).Formula))
         Dim lTextCell As Excel.Range = lCells.FirstOrDefault(Function(c) Not String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(c.Formula)).Reference))
         Dim lTextTemplate As CSapCellFormula = If(lTextCell Is Nothing, Nothing, CSapCellFormula.ParseFormula(CStr(lTextCell.Formula)))
-        Dim lMembers As List(Of CSapCellFormula) = GetMembers(lHeader.AspectId, m_Chars(0), lTemplate)
+        Dim lMembers As List(Of CSapCellFormula) = GetMembers(lHeader.AspectId, m_Chars(0), lTemplate, If(lTextTemplate Is Nothing, lTemplate.TextType, lTextTemplate.TextType))
         For Each lCell As Excel.Range In lCells
             lCell.ClearContents()
         Next

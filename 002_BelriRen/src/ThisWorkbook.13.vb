@@ -111,7 +111,7 @@ Partial Public NotInheritable Class ThisWorkbook
             {r.btnRefresh, "REF"}, {r.btnSettings, "SST"}, {r.mnuOriginOfData, "DOB"}, {r.btnOriginOfDataActiveMatrix, "ATM"},
             {r.btnOriginOfDataCell, "CEL"}, {r.mnuSecurity, "SEC"}, {r.btnSecurityRelease, "RLW"}, {r.btnJobManager, "JOB"},
             {r.btnAspects, "AST"}, {r.btnDataMatrixNew, "NEW"}, {r.btnDataMatrixNew2, "NDM"}, {r.btnDataMatrixChange, "EDT"},
-            {r.btnDataMatrixCheck, "TDC"}, {r.btnDataMatrixBuildUp, "BLD"}, {r.ddActiveMatrix, "ATM"},
+            {r.btnDataMatrixChange2, "EDT"}, {r.btnDataMatrixBuildUp, "BLD"}, {r.ddActiveMatrix, "ATM"},
             {r.mnuSingleValues, "SNL"}, {r.mnuSets, "SET"}, {r.mnuHierarchies, "HIE"}, {r.mnuAttributes, "ATT"},
             {r.btnStructures, "OBJ"}, {r.mnuPivotTables, "PVT"}, {r.btnNewPivot, "NEW"}, {r.btnChangePivot, "EDT"},
             {r.btnRefreshPivot, "REF"}, {r.btnDeletePivot, "DEL"}, {r.btnDeleteMatrix, "DLT"}, {r.btnRestoreMatrix, "UDO"},

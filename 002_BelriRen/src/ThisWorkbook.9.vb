@@ -37,7 +37,11 @@ Partial Public NotInheritable Class ThisWorkbook
     ' One form is kept per type. A disposed form is replaced by a new one. The type needs a public
     ' parameterless constructor.
     If lRes Is Nothing Then
-      lRes = CType(aType.GetConstructor(New Type() {}).Invoke(Nothing), Form)
+      Try
+        lRes = CType(aType.GetConstructor(New Type() {}).Invoke(Nothing), Form)
+      Catch ex As Reflection.TargetInvocationException
+        Throw ex.InnerException
+      End Try
       m_NonmodalForms(aType) = lRes
       aIsNewInstance = True
     Else

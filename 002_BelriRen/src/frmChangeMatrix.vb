@@ -260,11 +260,11 @@ Friend Class frmChangeMatrix
       m_Options.SignLogic = m_MatrixHeader.SignHandling
 
       ' Adjust the scaling factor
-      numUpDownScale.DataBindings.Add("Value", m_Options, "ScalingFactor")
       ' This is set before the scaling factor reaches the spinner, so the stored header value is
       ' taken as it is and is not snapped by the ValueChanged handler.
       m_ScalePrevious = m_MatrixHeader.ScalingFactor
       m_Options.ScalingFactor = m_MatrixHeader.ScalingFactor
+      numUpDownScale.DataBindings.Add("Value", m_Options, "ScalingFactor")
 
       ' Set the checkboxes
       chkShowCurrency.Checked = m_MatrixHeader.IsShowCurrency

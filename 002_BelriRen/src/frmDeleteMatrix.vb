@@ -13,6 +13,8 @@ Friend Class frmDeleteMatrix
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         Utils.SetFontSettings(Me)
+        ' Mono grows an auto-sized box around a filling panel without end, squeezing the list.
+        TableLayoutPanelRefEdit.Dock = DockStyle.Top
         ' Keep this handle; FormClosing passes it to Utils.FocusParent.
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
 

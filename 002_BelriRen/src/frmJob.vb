@@ -27,7 +27,7 @@ Friend Class frmJob
   Private m_AspectId As String
   Private m_IsCell As Boolean
 
-  Private ReadOnly m_OptionsSection As COptionsConfigSection
+  Private ReadOnly m_OptionsSection As COptionsConfigSection = CSettings.LoadOptionsSettings()
 
   Private m_OList As IEnumerable(Of CValue)
 
@@ -172,8 +172,8 @@ Friend Class frmJob
     Public Index As Integer?
   End Class
 
-  Private ReadOnly m_CharacteristicLookups As New List(Of CLookupData(Of CCharacteristic, String))
-  Private ReadOnly m_WorksheetLookups As New List(Of CLookupData(Of Excel.Worksheet, String))
+  Private ReadOnly m_CharacteristicLookups As New BindingList(Of CLookupData(Of CCharacteristic, String))
+  Private ReadOnly m_WorksheetLookups As New BindingList(Of CLookupData(Of Excel.Worksheet, String))
   Private ReadOnly m_OperationLookups As New List(Of CLookupData(Of CJob.OperationType, String))
 
   Private ReadOnly m_dependencyCharacteristics0 As New BindingList(Of CLookupData(Of String, String))
@@ -538,7 +538,7 @@ Friend Class frmJob
 
     CWizardPages1.SelectedIndex = m_Subscreen
 
-    cmdNext.Enabled = (m_Subscreen <> SUB_SUMMARY)
+    cmdNext.Enabled = True
     cmdBack.Enabled = (m_Subscreen <> SUB_CHARID)
     If m_Subscreen = SUB_SUMMARY Then
       cmdNext.Text = R3Text("SAV", Nothing)
@@ -815,7 +815,10 @@ Friend Class frmJob
     End If
 
     m_Job.ValueIds.Clear()
-    If Not String.IsNullOrEmpty(cboSheets.Text) Then
+    For Each lValueData As CValueData In m_SummaryDataCollection
+      m_Job.ValueIds.Add(lValueData.ValueId)
+    Next
+    If Not String.IsNullOrEmpty(cboSheets.Text) AndAlso m_Options.SelectedWorksheet IsNot Nothing Then
       ' The worksheet is stored by code name, so the job survives a sheet rename. LoadValues maps
       ' it back to the display name.
       cboSheets.Text = m_Options.SelectedWorksheet.GetCodeName

@@ -162,7 +162,7 @@ Partial Class frmNewMatrix
         Me.RefEditTableLayoutPanel.Controls.Add(Me.lblLocation, 0, 0)
         Me.RefEditTableLayoutPanel.Controls.Add(Me.RefEdit, 1, 0)
         Me.RefEditTableLayoutPanel.Controls.Add(Me.cmdConfirm, 2, 0)
-        Me.RefEditTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RefEditTableLayoutPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.RefEditTableLayoutPanel.Location = New System.Drawing.Point(3, 16)
         Me.RefEditTableLayoutPanel.Name = "RefEditTableLayoutPanel"
         Me.RefEditTableLayoutPanel.RowCount = 1

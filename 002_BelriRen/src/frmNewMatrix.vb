@@ -156,13 +156,13 @@ Friend Class frmNewMatrix
             End Using
         End If
 
-        ' The first free name "<matrix text> n" of the sheet is proposed.
+        ' The first free name "<matrix text>n" of the sheet is proposed (a workbook name holds no blank).
         Dim lSheetCodeName As String = m_Worksheet.GetCodeName()
         Dim lIndex As Integer = 1
-        Do While Globals.ThisWorkbook.MatrixHeaders.ExistMatrixHeader(lSheetCodeName, Declaration.R3Text("DMN", Nothing) & " " & lIndex)
+        Do While Globals.ThisWorkbook.MatrixHeaders.ExistMatrixHeader(lSheetCodeName, Declaration.R3Text("DMN", Nothing) & lIndex)
             lIndex += 1
         Loop
-        inpName.Text = Declaration.R3Text("DMN", Nothing) & " " & lIndex
+        inpName.Text = Declaration.R3Text("DMN", Nothing) & lIndex
 
         BindingSourceCharacteristic.DataSource = New CBindingListView(Of CCharUI)(m_Characteristics)
         RefEdit.Address = "'" & m_Worksheet.Name & "'!" & m_ActiveCell.Address()

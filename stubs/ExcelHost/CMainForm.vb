@@ -66,6 +66,9 @@ Public Class CMainForm
             For Each lGroup As RibbonGroup In lTab.Groups.Where(AddressOf Watch)
                 Dim lItems As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .AutoSize = True, .MaximumSize = New Size(0, 96), .Location = New Point(4, 16)}
                 lItems.Controls.AddRange(lGroup.Items.Where(AddressOf Watch).Select(AddressOf CreateRibbonControl).Where(Function(c) c IsNot Nothing).ToArray())
+                ' Mono sizes a wrapping top-down panel too narrow: take the width of its laid-out columns.
+                lItems.AutoSize = False
+                lItems.Size = New Size(lItems.Controls.Cast(Of Control)().Select(Function(c) c.Right + c.Margin.Right).DefaultIfEmpty(0).Max(), 96)
                 Dim lBox As New GroupBox With {.Text = lGroup.Label, .AutoSize = True}
                 lBox.Controls.Add(lItems)
                 lGroups.Controls.Add(lBox)

@@ -13,8 +13,8 @@ Namespace SAPConsBase
         Comparison
         [Default]
         Description
-        Key
-        [Long]
+        Key = None
+        [Long] = 13
         LongText
         Medium
         NODE_CHARNAM
@@ -114,7 +114,6 @@ Namespace SAPConsBase
     End Enum
     Public Enum MatrixModeType
         Initial
-        Initialization
         Loaded
         Requested
         Update
@@ -122,9 +121,10 @@ Namespace SAPConsBase
         [ReadOnly]
         BorderMode
         CellReading
-        Edit
-        eInsert
-        eModify
+        Initialization = Initial
+        eInsert = Initial
+        Edit = Loaded
+        eModify = Loaded
     End Enum
     Public Enum SetDataResultType
         AllVectorsUpLoaded
