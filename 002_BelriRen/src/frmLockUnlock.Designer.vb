@@ -185,7 +185,7 @@ Partial Class frmLockUnlock
         Me.tlpPassword.Controls.Add(Me.lblPwd1, 0, 0)
         Me.tlpPassword.Controls.Add(Me.txtPwd2, 1, 1)
         Me.tlpPassword.Controls.Add(Me.txtPwd1, 1, 0)
-        Me.tlpPassword.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tlpPassword.Dock = System.Windows.Forms.DockStyle.Top
         Me.tlpPassword.Location = New System.Drawing.Point(3, 16)
         Me.tlpPassword.Name = "tlpPassword"
         Me.tlpPassword.RowCount = 2

@@ -18,6 +18,8 @@ Partial Public NotInheritable Class Workbench
         Dim lHome As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-test-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(lHome)
         Environment.SetEnvironmentVariable("BELRIREN_HOME", lHome)
+        ' A workbook saved without a path of its own (as Excel's "Book1") lands in the current folder.
+        Environment.CurrentDirectory = lHome
         ' Globals accepts one workbook per process; each test starts its own.
         For Each lName As String In {"_factory", "_ThisWorkbook", "_SAPSheet", "_ThisRibbonCollection"}
             GetType(BelriRen.Globals).GetField(lName, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)

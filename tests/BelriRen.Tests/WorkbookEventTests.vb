@@ -1,0 +1,383 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+Imports Excel = Microsoft.Office.Interop.Excel
+
+''' <summary>Security, origin of data, job manager, the cell menu and Excel's events (issue 15).</summary>
+<Collection("Workbook")>
+Public Class WorkbookEventTests
+
+    Private Shared Sub LogOn(w As Workbench)
+        w.Session.RunMacro("Logon", "R/3", "DEV", "", "DEMO", "demo", "EN", "", "100")
+        Assert.True(w.Workbook.IsConnected)
+    End Sub
+
+    ''' <summary>The text of a message box (Mono keeps it in a private field).</summary>
+    Private Shared Function BoxText(aForm As Form) As String
+        Dim lField As FieldInfo = aForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(lField Is Nothing, aForm.Text, CStr(lField.GetValue(aForm)))
+    End Function
+
+    Private Shared Sub LockDialog(w As Workbench, aPassword As String, Optional aRepeat As String = Nothing)
+        w.Answer("frmLockUnlock", Sub(f)
+                                      Workbench.Fill(f, "txtPwd1", aPassword)
+                                      If Workbench.Find(Of TextBox)(f, "txtPwd2").Enabled Then Workbench.Fill(f, "txtPwd2", If(aRepeat, aPassword))
+                                      Workbench.Press(f, "cmdLock")
+                                      f.Close()
+                                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J38_LockThenUnlockWithTheRightPasswordOnly()
+        Using w As New Workbench()
+            LogOn(w)
+            Dim lLockLabel As String = w.Ribbon.btnSecurityLockUnlock.Label
+            w.Answer("frmLockUnlock", Sub(f)
+                                          Workbench.Fill(f, "txtBoxComment", "month end")
+                                          Workbench.Fill(f, "txtPwd1", "secret")
+                                          Workbench.Fill(f, "txtPwd2", "secret")
+                                          Workbench.Press(f, "cmdLock")
+                                          f.Close()
+                                      End Sub)
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            Assert.Empty(w.Unanswered)
+            Assert.True(w.Session.Workbook.ProtectStructure)
+            Assert.True(w.Sheet.ProtectContents)
+            Assert.Equal("month end", w.Workbook.LockInfo.Comment)
+            Assert.Equal("DEMO", w.Workbook.LockInfo.User)
+            Assert.NotEqual(lLockLabel, w.Ribbon.btnSecurityLockUnlock.Label)
+
+            Dim lMessage As String = Nothing
+            LockDialog(w, "guess")
+            w.Answer("MessageBoxForm", Sub(f)
+                                           lMessage = BoxText(f)
+                                           f.Close()
+                                       End Sub)
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            Assert.Empty(w.Unanswered)
+            Assert.NotNull(lMessage)
+            Assert.True(w.Sheet.ProtectContents)
+
+            LockDialog(w, "secret")
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            Assert.False(w.Sheet.ProtectContents)
+            Assert.False(w.Session.Workbook.ProtectStructure)
+            Assert.False(w.Workbook.HasMyPassword)
+            Assert.Equal(lLockLabel, w.Ribbon.btnSecurityLockUnlock.Label)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J38_DifferentPasswordsKeepTheDialogOpen()
+        Using w As New Workbench()
+            LogOn(w)
+            Dim lOpenAfter As Boolean
+            w.Answer("frmLockUnlock", Sub(f)
+                                          Workbench.Fill(f, "txtPwd1", "one")
+                                          Workbench.Fill(f, "txtPwd2", "two")
+                                          Workbench.Press(f, "cmdLock")
+                                          lOpenAfter = f.Visible
+                                          f.Close()
+                                      End Sub)
+            w.Answer("MessageBoxForm", Sub(f) f.Close())
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            Assert.Empty(w.Unanswered)
+            Assert.True(lOpenAfter)
+            Assert.False(w.Workbook.HasMyPassword)
+            Assert.False(w.Sheet.ProtectContents)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J52_J53_SaveStoresTheStateAndTheReopenedFileLoadsIt()
+        Dim lFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-j53-" & Guid.NewGuid().ToString("N") & ".xlsm")
+        Using w As New Workbench()
+            LogOn(w)
+            LockDialog(w, "secret")
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            w.Session.Application.SaveAsFilenameHandler = Function(aName, aFilter) lFile
+            w.Session.Workbook.Save()
+            Assert.True(IO.File.Exists(lFile))
+        End Using
+        Using w As New Workbench(lFile)
+            Assert.True(w.Workbook.IsOpened)
+            Assert.True(w.Workbook.HasMyPassword)
+            Assert.Equal("DEMO", w.Workbook.LockInfo.User)
+            Assert.True(w.Ribbon.btnLogon.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J53_CancelledSaveAsWritesNothing()
+        Using w As New Workbench()
+            Dim lAsked As String = Nothing
+            w.Session.Application.SaveAsFilenameHandler = Function(aName, aFilter)
+                                                              lAsked = aFilter
+                                                              Return Nothing
+                                                          End Function
+            w.Session.Workbook.Save()
+            Assert.Contains("xlsm", lAsked)
+            Assert.True(String.IsNullOrEmpty(w.Session.Workbook.Path))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J54_CloseRunsTheCloseMacroAndShutdownLogsOff()
+        Using w As New Workbench()
+            LogOn(w)
+            Dim lMacros As New CustomerMacros()
+            w.Session.Application.MacroModule = lMacros
+            Assert.True(w.Session.Close())
+            Assert.Contains("sap_customer_auto_close", lMacros.Ran)
+            Assert.False(w.Workbook.IsOpened)
+            Assert.False(w.Workbook.IsConnected)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J55_ActivateAndDeactivateRunTheCustomerMacros()
+        Using w As New Workbench()
+            Dim lMacros As New CustomerMacros()
+            w.Session.Application.MacroModule = lMacros
+            Dim lOther As Excel.Workbook = w.Session.Application.Workbooks.Add()
+            lOther.RaiseActivate()
+            w.Session.Workbook.RaiseActivate()
+            Assert.Equal({"sap_customer_workbook_deactivate", "sap_customer_workbook_activate"}, lMacros.Ran)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J57_NewSheetsGetUniqueCodeNames()
+        Using w As New Workbench()
+            w.Session.Workbook.Worksheets.Add()
+            w.Session.Workbook.Worksheets.Add()
+            Dim lCodes As List(Of String) = w.Session.Workbook.Worksheets.Cast(Of Excel.Worksheet)().Select(Function(s) s.CodeName).ToList()
+            Assert.DoesNotContain("", lCodes)
+            Assert.Equal(lCodes.Count, lCodes.Distinct(StringComparer.OrdinalIgnoreCase).Count())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J58_EditingALockedCellAsksFirst()
+        Using w As New Workbench()
+            Dim lCell As Excel.Range = w.Sheet.Range("C3")
+            lCell.Style = "SAPLocked"
+            w.Answer("MessageBoxForm", Sub(f) Workbench.Press(f, "No"))
+            lCell.Value = "typed"
+            Assert.Null(lCell.Value)
+            w.Answer("MessageBoxForm", Sub(f) Workbench.Press(f, "Yes"))
+            lCell.Value = "typed"
+            Assert.Empty(w.Unanswered)
+            Assert.Equal("typed", CStr(lCell.Value))
+            Assert.Equal("SAPUnLocked", CType(lCell.Style, Excel.Style).Name)
+        End Using
+    End Sub
+
+    ''' <summary>The open non-modal form of that type, after its messages ran.</summary>
+    Private Shared Function OpenForm(Of T As Form)() As T
+        Workbench.Pump()
+        Return Application.OpenForms.OfType(Of T)().Single()
+    End Function
+
+    ''' <summary>Right-clicks aAddress and returns the visible buttons of the cell menu.</summary>
+    Private Shared Function RightClick(w As Workbench, aAddress As String) As List(Of Microsoft.Office.Core.CommandBarButton)
+        Dim lRange As Excel.Range = w.Sheet.Range(aAddress)
+        lRange.Select()
+        w.Session.Workbook.RaiseBeforeRightClick(lRange)
+        Return w.Session.Application.CommandBars("Cell").Controls.OfType(Of Microsoft.Office.Core.CommandBarPopup)().Where(Function(p) p.Visible AndAlso p.Enabled).
+            SelectMany(Function(p) p.Controls.OfType(Of Microsoft.Office.Core.CommandBarButton)()).Where(Function(b) b.Visible).ToList()
+    End Function
+
+    Private Shared Function MenuButton(aButtons As List(Of Microsoft.Office.Core.CommandBarButton), aTag As String, Optional aCaption As String = Nothing) As Microsoft.Office.Core.CommandBarButton
+        Return aButtons.First(Function(b) b.Tag.EndsWith(aTag) AndAlso (aCaption Is Nothing OrElse b.Caption = aCaption))
+    End Function
+
+    <Fact>
+    Public Sub J40_OriginOfTheActiveMatrixIsShownAndPrinted()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Sheet.Range("F10").Select()
+            w.Ribbon.btnOriginOfDataActiveMatrix.PerformClick()
+            Dim lForm As Form = OpenForm(Of BelriRen.frmDoc)()
+            Dim lList As ListView = Workbench.Find(Of ListView)(lForm, "lvCharID")
+            Assert.Contains("000", lList.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text))
+            Workbench.Press(lForm, "cmdPrint")
+            Assert.Equal("Matrix1", CStr(w.Sheet.Range("G10").Value))
+            Assert.Equal("CS", CStr(w.Sheet.Range("G11").Value))
+            Assert.Contains("$B$3:$B$5", String.Join("|", w.Sheet.Range("G12:G30").Cells.Cast(Of Excel.Range)().Select(Function(c) CStr(c.Value2))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J40_PrintOverOccupiedCellsAsksAndNoWritesNothing()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Sheet.Range("A1").Select()
+            w.Ribbon.btnOriginOfDataActiveMatrix.PerformClick()
+            Dim lForm As Form = OpenForm(Of BelriRen.frmDoc)()
+            w.Answer("MessageBoxForm", Sub(f) Workbench.Press(f, "No"))
+            Workbench.Press(lForm, "cmdPrint")
+            Assert.Empty(w.Unanswered)
+            Assert.Equal("Matrix1", CStr(w.Sheet.Range("A1").Value))
+            Assert.Null(w.Sheet.Range("A2").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J41_TraceSourceExplainsADataCell()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Sheet.Range("C4").Select()
+            w.Ribbon.btnOriginOfDataCell.PerformClick()
+            Dim lTree As TreeView = Workbench.Find(Of TreeView)(OpenForm(Of BelriRen.frmTraceSource)(), "trvList")
+            Assert.Single(lTree.Nodes)
+            Dim lLines As String = String.Join("|", lTree.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Assert.Contains("4712", lLines)
+            Assert.Contains("400000", lLines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J44_J49_RightClickShowsTheMatrixCommandsAndTracesTheSource()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            Dim lButtons As List(Of Microsoft.Office.Core.CommandBarButton) = RightClick(w, "B3")
+            Assert.Contains(lButtons, Function(b) b.Tag.EndsWith("@ShortText"))
+            MenuButton(lButtons, "@", BelriRen.Declaration.R3Text("CEL")).Execute()
+            Dim lTree As TreeView = Workbench.Find(Of TreeView)(OpenForm(Of BelriRen.frmTraceSource)(), "trvList")
+            Assert.Contains("4711", String.Join("|", lTree.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text)))
+            Assert.DoesNotContain(RightClick(w, "F3"), Function(b) b.Tag.EndsWith("@ShortText"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J45_ShortTextWritesTextFormulasBesideTheKeys()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            MenuButton(RightClick(w, "B3:B5"), "@ShortText").Execute()
+            Assert.Contains("SAPCell(", CStr(w.Sheet.Range("C3").Formula))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J50_AssignACharacteristicNamesTheRange()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Sheet.Range("F3").Value = "001"
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            MenuButton(RightClick(w, "F3"), "@VERSION").Execute()
+            Dim lName As String = New BelriRen.CSapRangeName("VERSION", w.Sheet.CodeName, "Matrix1").BuildName()
+            Assert.Equal("$F$3", CStr(w.Workbook.GetAppRange(lName).Address))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J42_J43_AJobDefinedInTheManagerRunsForEachValue()
+        Using w As New Workbench()
+            w.Sheet.Range("F1").Value = "000"
+            w.Sheet.Range("C2").Value = "430000"
+            For i As Integer = 0 To 1
+                w.Sheet.Range("B" & (3 + i)).Formula = New BelriRen.CSapCellFormula With {.CharId = "COSTCENTER", .ValueId = CStr(4711 + i), .CompoundChar = "1000", .CompCharId = "COAREA"}.BuildFormula()
+            Next
+            w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "=F1"}, {"COAREA", "1000"}, {"KEYFIG", "AMOUNT"}, {"PERIOD", "001"}, {"COSTCENTER", "=B3:B4"}, {"ACCOUNT", "=C2"}})
+            w.Session.RunMacro("JobManager")
+            Dim lManager As Form = OpenForm(Of BelriRen.frmJobManager)()
+            w.Answer("frmJob ", Sub(f)
+                                    Dim lChars As ComboBox = Workbench.Find(Of ComboBox)(f, "cboChar")
+                                    lChars.SelectedIndex = lChars.Items.Cast(Of BelriRen.CLookupData(Of BelriRen.CCharacteristic, String))().ToList().FindIndex(Function(i) i.Key.CharId = "VERSION")
+                                    f.ValidateChildren()
+                                    Workbench.Press(f, "cmdNext")
+                                    Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridValues")
+                                    For Each lRow As DataGridViewRow In lGrid.Rows
+                                        lRow.Selected = True
+                                    Next
+                                    Workbench.Press(f, "cmdNext")
+                                    Assert.Equal("$F$1", Workbench.Find(Of TextBox)(f, "inpTarget").Text)
+                                    Assert.Equal(BelriRen.CJob.OperationType.PrintWorkbook, Workbench.Find(Of ComboBox)(f, "cboOperation").SelectedValue)
+                                    Workbench.Press(f, "cmdNext")
+                                    Workbench.Press(f, "cmdNext")
+                                End Sub)
+            Workbench.Press(lManager, "cmdNew")
+            Assert.Empty(w.Unanswered)
+            Dim lJob As BelriRen.CJob = w.Workbook.JobCollection.Jobs.Single()
+            Assert.Equal(1, Workbench.Find(Of DataGridView)(lManager, "gridJobs").Rows.Count)
+            Assert.Equal({"000", "100"}, lJob.ValueIds.OrderBy(Function(v) v))
+            Dim lReads As Integer = SAPConsBase.CSapSystem.Current.Calls.Where(Function(c) c.StartsWith("GetData")).Count()
+            Dim lPrinted As Integer = w.Session.Application.PrintedPages.Count
+            w.Session.RunMacro("ExecuteJob", lJob.Name)
+            Assert.Equal(lReads + 2, SAPConsBase.CSapSystem.Current.Calls.Where(Function(c) c.StartsWith("GetData")).Count())
+            Assert.Equal(lPrinted + 2 * w.Session.Workbook.Worksheets.Count, w.Session.Application.PrintedPages.Count)
+            Assert.Equal(CDbl(lJob.ValueIds.Last()), CDbl(w.Sheet.Range("F1").Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J43_AnUnknownJobIsReported()
+        Using w As New Workbench()
+            LogOn(w)
+            Dim lMessage As String = Nothing
+            w.Answer("MessageBoxForm", Sub(f)
+                                           lMessage = BoxText(f)
+                                           f.Close()
+                                       End Sub)
+            w.Session.RunMacro("ExecuteJob", "nojob")
+            Assert.Contains("nojob", lMessage)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J59_J58_AnOvertypedSapCellIsRepaired()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            Dim lCell As Excel.Range = w.Sheet.Range("B4")
+            Dim lFormula As String = CStr(lCell.Formula)
+            lCell.Select()
+            lCell.Value = "4713"
+            Assert.Equal(lFormula.Replace("""4712""", """4713"""), CStr(lCell.Formula))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J60_ActivatingASheetPurgesMatricesOfDeletedSheets()
+        Using w As New Workbench()
+            Dim lFirst As Excel.Worksheet = w.Sheet
+            Dim lSecond As Excel.Worksheet = CType(w.Session.Workbook.Worksheets.Add(), Excel.Worksheet)
+            lSecond.Activate()
+            w.NewCostCentreMatrix()
+            Dim lCode As String = lSecond.CodeName
+            w.Session.Application.DisplayAlerts = False
+            lSecond.Delete()
+            lFirst.Activate()
+            Assert.Empty(w.Workbook.MatrixHeaders.GetMatrixHeaders(lCode, False))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J67_AboutShowsTheLibraryVersion()
+        Using w As New Workbench()
+            Dim lText As String = Nothing
+            w.Answer("frmAbout", Sub(f)
+                                     lText = String.Join(" ", Workbench.Controls(Of Control)(f).Select(Function(c) c.Text))
+                                     f.Close()
+                                 End Sub)
+            w.Ribbon.btnAbout.PerformClick()
+            Assert.Empty(w.Unanswered)
+            Dim lLibrary As Assembly = GetType(VisCarrSE_NET.VCTVisCarr.VersionInfo).Assembly
+            Assert.Contains(lLibrary.GetCustomAttribute(Of AssemblyCopyrightAttribute)().Copyright, lText)
+        End Using
+    End Sub
+
+    ''' <summary>A workbook macro module with the customer's macros.</summary>
+    Public Class CustomerMacros
+        Public ReadOnly Ran As New List(Of String)
+        Public Sub sap_customer_auto_close()
+            Ran.Add("sap_customer_auto_close")
+        End Sub
+        Public Sub sap_customer_workbook_activate()
+            Ran.Add("sap_customer_workbook_activate")
+        End Sub
+        Public Sub sap_customer_workbook_deactivate()
+            Ran.Add("sap_customer_workbook_deactivate")
+        End Sub
+    End Class
+End Class
