@@ -1,8 +1,9 @@
 ' Stand-in for the workbook's macro module (the functions that cell formulas and Application.Run call): each macro
-' hands on to the automation object that the customization's GetAutomationObject returned.
+' hands on to the automation object that the customization's GetAutomationObject returned. A workbook with macros of
+' its own (sap_customer_auto_open ...) has a module that inherits this one (HostLoader.Start's aMacros).
 
 ''' <summary>The workbook's macros; Excel.Application.Run and the formulas call its public methods by name.</summary>
-Public NotInheritable Class CMacroModule
+Public Class CMacroModule
 
     ''' <summary>The automation object of the started customization (set by HostLoader).</summary>
     Friend Property AutomationObject As Object

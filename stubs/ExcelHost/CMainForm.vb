@@ -1,5 +1,5 @@
 ' Stand-in for Excel's window: the workbook's ribbon, a grid of the active sheet with sheet tabs, the "Cell" context
-' menu, the hot keys bound with OnKey, a formula bar and a macro box (Excel's "run macro").
+' menu, the drop-down of list-validation cells, the hot keys bound with OnKey, a formula bar and a macro box (Excel's "run macro").
 Public Class CMainForm
     Inherits Form
 
@@ -14,6 +14,7 @@ Public Class CMainForm
     Private ReadOnly m_SheetTabs As New ToolStrip With {.Dock = DockStyle.Bottom, .GripStyle = ToolStripGripStyle.Hidden}
     Private ReadOnly m_Status As New ToolStripStatusLabel With {.Spring = True, .TextAlign = ContentAlignment.MiddleLeft}
     Private ReadOnly m_Timer As New Timer With {.Interval = 500}
+    Private ReadOnly m_DropDown As New Button With {.Text = ChrW(&H25BE), .Visible = False, .FlatStyle = FlatStyle.Flat, .TabStop = False}
     Private ReadOnly m_Watched As New List(Of RibbonComponent)
     Private m_Sheet As Excel.Worksheet
     Private m_Syncing As Boolean
@@ -37,6 +38,9 @@ Public Class CMainForm
         AddHandler m_Grid.EditingControlShowing, Sub(s, e) e.Control.Text = CStr(m_Sheet.Cells(m_Grid.CurrentCell.RowIndex + 1, m_Grid.CurrentCell.ColumnIndex + 1).Formula)
         AddHandler m_Grid.SelectionChanged, AddressOf Grid_SelectionChanged
         AddHandler m_Grid.CellMouseDown, AddressOf Grid_CellMouseDown
+        AddHandler m_Grid.Scroll, Sub() PlaceDropDown()
+        AddHandler m_DropDown.Click, Sub() ShowDropDown()
+        m_Grid.Controls.Add(m_DropDown)
         AddHandler m_Timer.Tick, AddressOf Timer_Tick
         Dim lApplication As Excel.Application = aSession.Application
         AddHandler lApplication.SheetActivate, Sub(aSheet) Perform(AddressOf ShowSheet)
@@ -205,6 +209,52 @@ Public Class CMainForm
         If lCell Is Nothing Then Return
         m_Address.Text = CStr(lCell.Address(False, False))
         m_FormulaBar.Text = CStr(lCell.Formula)
+        PlaceDropDown()
+    End Sub
+
+    ''' <summary>The list source of the cell's list validation (Formula1), Nothing when it has none.</summary>
+    Private Shared Function ListSource(aCell As Excel.Range) As String
+        Try
+            Return If(aCell.Validation.Type = Excel.XlDVType.xlValidateList, aCell.Validation.Formula1, Nothing)
+        Catch ex As Runtime.InteropServices.COMException
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>Opens the cell's drop-down as Excel does: a "=" source is evaluated (a macro may run), its range gives the values
+    ''' to pick; other text is the list itself. None when the cell has no list validation or the source gives no range.</summary>
+    Public Shared Function DropDownValues(aCell As Excel.Range) As String()
+        Dim lSource As String = ListSource(aCell)
+        If lSource Is Nothing Then Return {}
+        If Not lSource.StartsWith("=") Then Return lSource.Split(","c).Select(Function(v) v.Trim()).ToArray()
+        Dim lList As Excel.Range = TryCast(aCell.Application.Evaluate(lSource), Excel.Range)
+        If lList Is Nothing Then Return {}
+        Return lList.Cells.Cast(Of Excel.Range)().Select(Function(c) Convert.ToString(c.Value)).ToArray()
+    End Function
+
+    ''' <summary>Shows the drop-down button at the active cell when it has a list validation.</summary>
+    Private Sub PlaceDropDown()
+        Dim lCell As Excel.Range = m_Session.Application.ActiveCell
+        m_DropDown.Visible = False
+        If lCell Is Nothing OrElse lCell.Worksheet IsNot m_Sheet OrElse ListSource(lCell) Is Nothing Then Return
+        Dim lRect As Rectangle = m_Grid.GetCellDisplayRectangle(lCell.Column - 1, lCell.Row - 1, False)
+        m_DropDown.Bounds = New Rectangle(lRect.Right, lRect.Top, lRect.Height, lRect.Height)
+        m_DropDown.Visible = lRect.Width > 0
+    End Sub
+
+    ''' <summary>The drop-down button or Alt+Down: the values of the list to pick; picking one writes it into the cell.</summary>
+    Private Sub ShowDropDown()
+        Dim lCell As Excel.Range = m_Session.Application.ActiveCell
+        If lCell Is Nothing Then Return
+        Dim lValues As String() = {}
+        Perform(Sub() lValues = DropDownValues(lCell))
+        If lValues.Length = 0 Then Return
+        Dim lMenu As New ContextMenuStrip()
+        For Each lValue As String In lValues
+            lMenu.Items.Add(lValue, Nothing, Sub() Perform(Sub() lCell.Value = lValue))
+        Next
+        Dim lRect As Rectangle = m_Grid.GetCellDisplayRectangle(lCell.Column - 1, lCell.Row - 1, False)
+        lMenu.Show(m_Grid, New Point(lRect.Left, lRect.Bottom))
     End Sub
 
     Private Sub Grid_CellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs)
@@ -282,9 +332,13 @@ Public Class CMainForm
 
 #Region "Keys, macros, save and close"
 
-    ''' <summary>Ctrl+S runs Save (BeforeSave, AfterSave); other Ctrl keys run the macro that OnKey bound to them ("^{F4}").</summary>
+    ''' <summary>Alt+Down opens the cell's drop-down; Ctrl+S runs Save (BeforeSave, AfterSave); other Ctrl keys run the macro that OnKey bound to them ("^{F4}").</summary>
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
         MyBase.OnKeyDown(e)
+        If e.Alt AndAlso e.KeyCode = Keys.Down Then
+            e.Handled = True
+            ShowDropDown()
+        End If
         If Not e.Control Then Return
         If e.KeyCode = Keys.S Then
             e.Handled = True

@@ -13,9 +13,10 @@ Public NotInheritable Class HostLoader
     End Sub
 
     ''' <summary>Opens aFile (or adds a new workbook), creates ThisWorkbook and runs its start-up and ribbon.</summary>
-    Public Shared Function Start(Optional aFile As String = Nothing) As HostSession
+    ''' <param name="aMacros">The workbook's own macro module (its macros beside the SAP functions); a plain one by default.</param>
+    Public Shared Function Start(Optional aFile As String = Nothing, Optional aMacros As CMacroModule = Nothing) As HostSession
         Dim lApplication As New Excel.Application()
-        Dim lMacros As New CMacroModule()
+        Dim lMacros As CMacroModule = If(aMacros, New CMacroModule())
         lApplication.MacroModule = lMacros
         Dim lWorkbook As Excel.Workbook = If(String.IsNullOrEmpty(aFile), lApplication.Workbooks.Add(), lApplication.Workbooks.Open(aFile))
         Dim lRuntime As HostItemRuntime = HostItemRuntime.Start(Assembly.Load(CustomizationAssembly), lWorkbook)

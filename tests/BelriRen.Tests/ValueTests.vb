@@ -181,6 +181,22 @@ Public Class ValueTests
     End Sub
 
     <Fact>
+    Public Sub J28_TheCellsDropDownEvaluatesTheF4ValidationAndOpensTheValueHelp()
+        Using w As New Workbench()
+            Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
+            WriteCostCentres(w, lHeader, "B5", "4711", "4712")
+            w.Workbook.Names.Add("SAPFuncF4Help", "=SAPF4Help()", True)
+            w.Sheet.Range("B6").Select()
+            Choose(w, {"4713"})
+            Dim lList As String() = ExcelHost.CMainForm.DropDownValues(w.Sheet.Range("B6"))
+            Wait()
+            Assert.Empty(w.Unanswered)
+            Assert.Empty(lList)
+            Assert.Equal("4713", BelriRen.CSapCellFormula.ParseFormula(Formula(w, "B6")).ValueId)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J28_F4OnAStructureCellOpensTheStructuresDialog()
         Using w As New Workbench()
             StartWithMatrix(w)

@@ -14,7 +14,7 @@ Partial Public NotInheritable Class Workbench
     Private ReadOnly m_Handled As New HashSet(Of Form)
     Private ReadOnly m_Timer As New Timer With {.Interval = 50}
 
-    Public Sub New(Optional aFile As String = Nothing)
+    Public Sub New(Optional aFile As String = Nothing, Optional aMacros As ExcelHost.CMacroModule = Nothing)
         Dim lHome As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-test-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(lHome)
         Environment.SetEnvironmentVariable("BELRIREN_HOME", lHome)
@@ -27,7 +27,7 @@ Partial Public NotInheritable Class Workbench
         ' Dialogs are modal: a timer finds them in whatever message loop runs, also a dialog's own.
         AddHandler m_Timer.Tick, AddressOf AnswerDialogs
         m_Timer.Start()
-        Session = ExcelHost.HostLoader.Start(aFile)
+        Session = ExcelHost.HostLoader.Start(aFile, aMacros)
     End Sub
 
     Public ReadOnly Property Workbook As BelriRen.ThisWorkbook

@@ -367,9 +367,95 @@ Public Class WorkbookEventTests
         End Using
     End Sub
 
+    ''' <summary>Writes the cost centre hierarchy STD, nodes before or after their children, into B3:B7 as frmValue does and makes a matrix of it.</summary>
+    Private Shared Sub NewHierarchyMatrix(w As Workbench, aNodesFirst As Boolean)
+        Dim lNodes As String() = {"EUROPE 0", "SERVICES 1", "4711 2", "4712 2", "4713 1"}
+        If Not aNodesFirst Then lNodes = {"4711 2", "4712 2", "SERVICES 1", "4713 1", "EUROPE 0"}
+        For i As Integer = 0 To 4
+            Dim lNode As String() = lNodes(i).Split(" "c)
+            w.Sheet.Range("B" & (3 + i)).Formula = New BelriRen.CSapCellFormula With {.CharId = "COSTCENTER", .ValueId = lNode(0), .HierLevel = CInt(lNode(1)), .HierId = "STD", .IsNode = Not IsNumeric(lNode(0)), .CompoundChar = "1000", .CompCharId = "COAREA"}.BuildFormula()
+        Next
+        w.Sheet.Range("C2").Value = "400000"
+        w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "000"}, {"COAREA", "1000"}, {"KEYFIG", "AMOUNT"}, {"COSTCENTER", "=B3:B7"}, {"ACCOUNT", "=C2"}})
+    End Sub
+
+    <Fact>
+    Public Sub J46_GroupAndUngroupTheHierarchyFromTheMenu()
+        Using w As New Workbench()
+            ' Summaries below (Excel's default): the nodes follow their children.
+            NewHierarchyMatrix(w, False)
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@True").Execute()
+            Assert.Equal({3, 3, 2, 2, 1}, Enumerable.Range(3, 5).Select(Function(r) CInt(w.Sheet.Range("B" & r).EntireRow.OutlineLevel)))
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@False").Execute()
+            Assert.Equal({1, 1, 1, 1, 1}, Enumerable.Range(3, 5).Select(Function(r) CInt(w.Sheet.Range("B" & r).EntireRow.OutlineLevel)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J47_HierarchyFormulaSumsTheChildrenOfEachNode()
+        Using w As New Workbench()
+            NewHierarchyMatrix(w, True)
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@", BelriRen.Declaration.R3Text("M23")).Execute()
+            Assert.Equal("=SUM(R[1]C,R[4]C)", CStr(w.Sheet.Range("C3").FormulaR1C1))
+            Assert.Equal("=SUM(R[1]C,R[2]C)", CStr(w.Sheet.Range("C4").FormulaR1C1))
+            Assert.DoesNotContain("SUM", CStr(w.Sheet.Range("C5").Formula))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J48_F4FromTheMenuReplacesTheCellsValue()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Answer("frmValue", Sub(f)
+                                     Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridData")
+                                     lGrid.ClearSelection()
+                                     lGrid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CType(r.DataBoundItem, SAPConsBase.CValue).ValueId = "4713").Selected = True
+                                     Workbench.Press(f, "cmdOK")
+                                 End Sub)
+            MenuButton(RightClick(w, "B3"), "MatrixCell@", BelriRen.Declaration.R3Text("SNL")).Execute()
+            For i As Integer = 1 To 30
+                Workbench.Pump()
+                Threading.Thread.Sleep(10)
+            Next
+            Assert.Empty(w.Unanswered)
+            Assert.Equal("4713", BelriRen.CSapCellFormula.ParseFormula(CStr(w.Sheet.Range("B3").Formula)).ValueId)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J51_AssignGloballyNamesTheRangeForEachMatrixOfTheAspect()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.NewMatrix("A10", "CS", New Dictionary(Of String, String) From {{"VERSION", "100"}, {"COAREA", "1000"}, {"KEYFIG", "QUANTITY"}, {"COSTCENTER", "4711"}, {"ACCOUNT", "430000"}})
+            w.Sheet.Range("F3").Value = "001"
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            RightClick(w, "F3")
+            Dim lGlobal As String = BelriRen.Declaration.R3Text("AXL") & " (" & BelriRen.Declaration.R3Text("WKB") & ")"
+            w.Session.Application.CommandBars("Cell").Controls.OfType(Of Microsoft.Office.Core.CommandBarPopup)().Single(Function(p) p.Caption = lGlobal).
+                Controls.OfType(Of Microsoft.Office.Core.CommandBarButton)().Single(Function(b) b.Tag.EndsWith("@VERSION")).Execute()
+            For Each lMatrix As String In {"Matrix1", "Matrix2"}
+                Assert.Equal("$F$3", CStr(w.Workbook.GetAppRange(New BelriRen.CSapRangeName("VERSION", w.Sheet.CodeName, lMatrix).BuildName()).Address))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J52_StartupRunsTheWorkbooksAutoOpenMacro()
+        Dim lMacros As New CustomerMacros()
+        Using w As New Workbench(aMacros:=lMacros)
+            Assert.Equal("sap_customer_auto_open", lMacros.Ran.First())
+            Assert.True(w.Workbook.IsOpened)
+        End Using
+    End Sub
+
     ''' <summary>A workbook macro module with the customer's macros.</summary>
     Public Class CustomerMacros
+        Inherits ExcelHost.CMacroModule
         Public ReadOnly Ran As New List(Of String)
+        Public Sub sap_customer_auto_open()
+            Ran.Add("sap_customer_auto_open")
+        End Sub
         Public Sub sap_customer_auto_close()
             Ran.Add("sap_customer_auto_close")
         End Sub

@@ -205,6 +205,16 @@ Namespace Microsoft.Office.Interop.Excel
             Return If(lAnswer, CObj(False))
         End Function
 
+        ''' <summary>Evaluates formula text (with or without "=") on the active sheet: a reference gives its Range, an error its value.</summary>
+        Public Function Evaluate(Name As Object) As Object
+            Dim lText As String = CStr(Name)
+            Try
+                Return CFormula.Evaluate(ActiveWorksheet, If(lText.StartsWith("="), lText.Substring(1), lText), New List(Of Range), True)
+            Catch ex As CFormulaError
+                Return ErrValue(ex.Code)
+            End Try
+        End Function
+
         ''' <summary>Runs the macro module's public method of that name ("Book!Macro" too); throws when there is none.</summary>
         Public Function Run(Macro As Object, ParamArray Args() As Object) As Object
             Dim lName As String = CStr(Macro)

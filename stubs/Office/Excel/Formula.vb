@@ -25,12 +25,14 @@ Namespace Microsoft.Office.Interop.Excel
             m_Sheet = aSheet : m_Text = aText : m_Refs = aRefs
         End Sub
 
-        ''' <summary>Evaluates formula text (without the leading "="); the ranges it reads go into aRefs.</summary>
-        Friend Shared Function Evaluate(aSheet As Worksheet, aText As String, aRefs As List(Of Range)) As Object
+        ''' <summary>Evaluates formula text (without the leading "="); the ranges it reads go into aRefs; aKeepRange gives a reference as its Range.</summary>
+        Friend Shared Function Evaluate(aSheet As Worksheet, aText As String, aRefs As List(Of Range), Optional aKeepRange As Boolean = False) As Object
             Dim f As New CFormula(aSheet, aText, aRefs)
-            Dim v As Object = f.Deref(f.ParseExpr())
+            Dim v As Object = f.ParseExpr()
+            If Not (aKeepRange AndAlso TypeOf v Is Range) Then v = f.Deref(v)
             f.SkipSpace()
             If f.m_Pos < f.m_Text.Length Then Throw New CFormulaError(ErrName)
+            If TypeOf v Is Range Then Return v
             If v Is Nothing Then Return 0.0
             If TypeOf v Is String OrElse TypeOf v Is Boolean OrElse TypeOf v Is Date OrElse TypeOf v Is Double Then Return v
             If TypeOf v Is IConvertible Then Return Convert.ToDouble(v, CultureInfo.InvariantCulture)
@@ -183,7 +185,7 @@ Namespace Microsoft.Office.Interop.Excel
             If lName Is Nothing Then Throw New CFormulaError(ErrName)
             If lName.Target IsNot Nothing Then Return Track(lName.Target)
             If lName.IsRefError Then Throw New CFormulaError(ErrRef)
-            Return Evaluate(m_Sheet, lName.Formula.Substring(1), m_Refs)
+            Return Evaluate(m_Sheet, lName.Formula.Substring(1), m_Refs, True)
         End Function
 
         Private Function ReadId() As String

@@ -356,11 +356,27 @@ Namespace Microsoft.Office.Interop.Excel
             m_Range = aRange
         End Sub
         Public Sub Add(Type As XlDVType, Optional AlertStyle As Object = Nothing, Optional [Operator] As Object = Nothing, Optional Formula1 As Object = Nothing, Optional Formula2 As Object = Nothing)
-            m_Range.ForEachCell(Sub(c) c.Validation = CStr(Formula1), True)
+            m_Range.ForEachCell(Sub(c) c.Validation = CInt(Type) & "," & CStr(Formula1), True)
         End Sub
         Public Sub Delete()
             m_Range.ForEachCell(Sub(c) c.Validation = Nothing, False)
         End Sub
+        ''' <summary>The XlDVType of the first cell's validation; like Excel, throws when it has none.</summary>
+        Public ReadOnly Property Type As Integer
+            Get
+                Return CInt(Stored().Split(","c)(0))
+            End Get
+        End Property
+        Public ReadOnly Property Formula1 As String
+            Get
+                Return Stored().Substring(Stored().IndexOf(","c) + 1)
+            End Get
+        End Property
+        Private Function Stored() As String
+            Dim c As CCell = m_Range.FirstCell(False)
+            If c Is Nothing OrElse c.Validation Is Nothing Then Throw XlError("The cell has no validation.")
+            Return c.Validation
+        End Function
     End Class
 
     ''' <summary>The fill of a range or of a style; a cell without its own colour shows its style's.</summary>
