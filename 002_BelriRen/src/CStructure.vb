@@ -179,6 +179,8 @@ Friend Class CStructure
         If lKey Is Nothing OrElse String.IsNullOrEmpty(lKey.CompCharId) Then Return lDeps
         Dim lIds() As String = lKey.CompCharId.Split("@"c)
         Dim lValues() As String = If(aValue.CompoundCharVal, lKey.CompoundChar).Split("@"c)
+        ' frmValue keeps them with their char ids ("A@1@B@2").
+        If lValues.Length = 2 * lIds.Length AndAlso lValues(0) = lIds(0) Then lValues = lValues.Where(Function(v, i) i Mod 2 = 1).ToArray()
         For i As Integer = 0 To Math.Min(lIds.Length, lValues.Length) - 1
             lDeps.Add(New CCharIdValueId With {.CharId = lIds(i), .ValueId = lValues(i)})
         Next

@@ -250,12 +250,32 @@ Public Class DataTransferTests
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
             w.Session.RunMacro("DownloadDataWKB", True, True)
             Assert.Equal(0, SapCalls("GetData"))
-            Dim lWait As Date = Date.Now.AddSeconds(10)
-            While SapCalls("GetData") = 0 AndAlso Date.Now < lWait
-                Workbench.Pump()
-                Threading.Thread.Sleep(20)
-            End While
+            WaitForGetData(1)
             Assert.Equal(Expected("4711", "001"), CellValue(w, 3, 2))
+        End Using
+    End Sub
+
+    ''' <summary>Lets the scheduler's timer run until the SAP stand-in has served aCount data reads (10 s at most).</summary>
+    Private Shared Sub WaitForGetData(aCount As Integer)
+        Dim lWait As Date = Date.Now.AddSeconds(10)
+        While SapCalls("GetData") < aCount AndAlso Date.Now < lWait
+            Workbench.Pump()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub J21_TypingOverASapCellKeyReloadsTheMatrixFromTheScheduler()
+        Using w As New Workbench()
+            Logon(w)
+            SetUpMatrix(w, "M1", 3, {"4713", "4711"}, {"001", "002"})
+            w.Sheet.Range("A3").Formula = New CSapCellFormula With {.CharId = "COSTCENTER", .ValueId = "4713", .CompoundChar = "1000", .CompCharId = "COAREA"}.BuildFormula()
+            w.Ribbon.btnImportDataActiveMatrix.PerformClick()
+            If Not w.Workbook.CanRefreshDataAutomatically Then w.Ribbon.chboxRefreshValuesAutomatically.PerformClick()
+            w.Sheet.Range("A3").Select()
+            w.Sheet.Range("A3").Value = "4712"
+            WaitForGetData(2)
+            Assert.Equal(Expected("4712", "001"), CellValue(w, 3, 2))
         End Using
     End Sub
 

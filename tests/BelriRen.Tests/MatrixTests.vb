@@ -140,7 +140,7 @@ Public Class MatrixTests
                                                                     Workbench.Controls(Of ComboBox)(d).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = lFile
                                                                     Workbench.Press(d, "Save")
                                                                 End Sub)
-                                         w.Answer("SAP Interactive Excel", Sub(m) Workbench.Press(m, "OK"))
+                                         w.Answer("BelriRen", Sub(m) Workbench.Press(m, "OK"))
                                          Workbench.Press(f, "cmdPrint")
                                          Workbench.Press(f, "cmdClose")
                                      End Sub)
@@ -325,7 +325,7 @@ Public Class MatrixTests
             w.NewCostCentreMatrix()
             Dim lMessage As String = Nothing
             w.Answer("frmNewMatrix", Sub(f)
-                                         w.Answer("SAP Interactive Excel", Sub(m)
+                                         w.Answer("BelriRen", Sub(m)
                                                                                lMessage = Workbench.MessageText(m)
                                                                                Workbench.Press(m, "OK")
                                                                                Workbench.Press(f, "cmdCancel")
@@ -347,7 +347,7 @@ Public Class MatrixTests
             CType(w.Workbook.Worksheets("Sheet2"), Excel.Worksheet).Activate()
             Assert.False(w.Ribbon.btnDataMatrixChange.Enabled)
             Dim lMessage As String = Nothing
-            w.Answer("SAP Interactive Excel", Sub(m)
+            w.Answer("BelriRen", Sub(m)
                                                   lMessage = Workbench.MessageText(m)
                                                   Workbench.Press(m, "OK")
                                               End Sub)
@@ -370,7 +370,7 @@ Public Class MatrixTests
             Workbench.Press(f, "cmdSave")
             Workbench.Pump()
             Dim lMessage As String = Nothing
-            w.Answer("SAP Interactive Excel", Sub(m)
+            w.Answer("BelriRen", Sub(m)
                                                   lMessage = Workbench.MessageText(m)
                                                   Workbench.Press(m, "OK")
                                               End Sub)

@@ -233,6 +233,49 @@ Public Class ValueTests
     End Sub
 
     <Fact>
+    Public Sub J29_RefreshRereadsTheSetFromSapAndRewritesItsCells()
+        Using w As New Workbench()
+            StartWithMatrix(w)
+            InsertSet(w, "FRONT")
+            Dim lData As Xml.Linq.XElement = CType(GetType(SAPConsBase.CSapSystem).GetField("m_Data", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(SAPConsBase.CSapSystem.Current), Xml.Linq.XElement)
+            lData.Descendants("Set").Single(Function(s) CStr(s.Attribute("id")) = "FRONT").SetAttributeValue("members", "4711,4712,4713")
+            w.Answer("frmStructures", Sub(f)
+                                          Workbench.Press(f, "tsbRefresh")
+                                          Workbench.Press(f, "btnCancel")
+                                      End Sub)
+            w.Ribbon.btnStructures.PerformClick()
+            Wait()
+            Assert.Empty(w.Unanswered)
+            Assert.Equal({"Administration Europe", "IT services Europe", "Sales office Europe"}, {Shown(w, "B5"), Shown(w, "B6"), Shown(w, "B7")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J29_ChangeChoosesAnotherSetAndApplyRewritesTheCells()
+        Using w As New Workbench()
+            StartWithMatrix(w)
+            InsertSet(w, "FRONT")
+            w.Answer("frmStructures", Sub(f)
+                                          Workbench.Press(f, "tsbChange")
+                                          Workbench.Press(f, "OKButton")
+                                      End Sub)
+            w.Answer("frmValueSelector", Sub(f)
+                                             Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridData")
+                                             lGrid.ClearSelection()
+                                             lGrid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CType(r.DataBoundItem, SAPConsBase.CValue).ValueId = "OVERHEAD").Selected = True
+                                             Workbench.Press(f, "btnOk")
+                                         End Sub)
+            w.Answer("Apply changes", Sub(f) Workbench.Press(f, "Yes"))
+            w.Ribbon.btnStructures.PerformClick()
+            Wait()
+            Assert.Empty(w.Unanswered)
+            Assert.Equal({"Administration Europe", "IT services Europe"}, {Shown(w, "B5"), Shown(w, "B6")})
+            Dim lStructure As BelriRen.CStructure = w.Workbook.Structures.GetStructure(BelriRen.CSapCellFormula.ParseFormula(Formula(w, "B5")).ObjectId)
+            Assert.Equal("OVERHEAD", lStructure.StructureCharList.First().Values(0).Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J29_AMatrixWithoutStructuresSaysSoAndShowsNoDialog()
         Using w As New Workbench()
             StartWithMatrix(w)
@@ -241,7 +284,7 @@ Public Class ValueTests
             w.Workbook.ActiveMatrixes.SetActiveMatrixName("Sheet1", "M2")
             w.Workbook.UpdateRibbon()
             Dim lText As String = Nothing
-            w.Answer("SAP Interactive Excel", Sub(f)
+            w.Answer("BelriRen", Sub(f)
                                                   lText = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
                                                   Workbench.Press(f, "OK")
                                               End Sub)
