@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports SAPConsBase
 Imports SAPConsBase.Logging
 
@@ -213,7 +214,16 @@ Friend NotInheritable Class CGetSetDataAndVectors
             Dim lHeaderMessage As CHeaderMessage = aMatrices(aCallNo).HeaderMessage
             lHeaderMessage.MessageText = aMatrixHeader.MatrixName
             lHeaderMessage.MessageType = If(lResult = SetDataResultType.PartialUpload, MessageType.Warning, MessageType.Fatal)
-            lHeaderMessage.Messages.Add(New CMessage With {.MessageText = aMsgOut, .MessageType = lHeaderMessage.MessageType})
+            ' One message per line of the outcome; a line that names a line of the request ("Line 3: ...")
+            ' points at that line's data cell, so the message log can jump there.
+            For Each lLine As String In aMsgOut.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
+                Dim lMatch As Match = Regex.Match(lLine, "^Line (\d+):")
+                Dim lCellRef As String = Nothing
+                If lMatch.Success AndAlso CInt(lMatch.Groups(1).Value) <= lCells.Count Then
+                    lCellRef = "'" & aSheet.Name & "'!" & GetDataCell(aSheet, aMatrixHeader, lCells(CInt(lMatch.Groups(1).Value) - 1)).Address
+                End If
+                lHeaderMessage.Messages.Add(New CMessage With {.MessageText = lLine, .MessageType = lHeaderMessage.MessageType, .CellRef = lCellRef})
+            Next
             Dim lIsNew As Boolean
             DirectCast(Globals.ThisWorkbook.GetInstanceOfNonModalForm(GetType(frmMessageLog), lIsNew), frmMessageLog).AddMessages(New CHeaderMessage() {lHeaderMessage})
         End If

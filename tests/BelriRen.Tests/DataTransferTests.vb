@@ -346,7 +346,13 @@ Public Class DataTransferTests
             Assert.Empty(w.Unanswered)
             Assert.Contains("9999", lTexts.Single())
             Assert.Equal(500.0, Expected("4711", "001"))
-            Assert.True(Application.OpenForms.OfType(Of frmMessageLog)().Single().HasMessages)
+            Dim lLog As frmMessageLog = Application.OpenForms.OfType(Of frmMessageLog)().Single()
+            Assert.True(lLog.HasMessages)
+            ' J56: a double-click on the refused line's message jumps to its data cell (the 9999 row).
+            Dim lTree As TreeView = Workbench.Find(Of TreeView)(lLog, "lstTxtError")
+            lTree.SelectedNode = lTree.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).First(Function(n) n.Tag IsNot Nothing)
+            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lTree, {EventArgs.Empty})
+            Assert.Equal(4, w.Session.Application.ActiveCell.Row)
         End Using
     End Sub
 
