@@ -76,6 +76,8 @@ Partial Friend Class frmOptions
         Try
 
             m_LastBidningSource = GetCharValues(l_CharacteristicCurrent, m_ValueIdDescDictionary)
+            ' Mono's combo box cell does not pass the column's members on to the editing control.
+            l_Control.DisplayMember = ColumnValueId.DisplayMember : l_Control.ValueMember = ColumnValueId.ValueMember
             l_Control.DataSource = m_LastBidningSource
 
             If m_LastBidningSource.Count > 0 Then
@@ -245,6 +247,8 @@ Partial Friend Class frmOptions
 
                 ' Ending the edit right after the commit triggers CellParsing, which writes the
                 ' value to the bound characteristic.
+                ' Mono's grid raises no CellParsing, so it is run here (again, under .NET).
+                gridGlobalParameters_CellParsing(gridGlobalParameters, New DataGridViewCellParsingEventArgs(gridGlobalParameters.CurrentCell.RowIndex, gridGlobalParameters.CurrentCell.ColumnIndex, m_LastSelectedValue, GetType(String), gridGlobalParameters.CurrentCell.InheritedStyle))
                 gridGlobalParameters.EndEdit()
 
             End If

@@ -51,6 +51,56 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub GlobalParameterPickedInTheGridIsSaved()
+        Using w As New Workbench()
+            w.LogonDemo()
+            w.Workbook.AspectId = "CS"
+            w.Ribbon.btnSettings.PerformClick()
+            Dim f As Form = w.OpenForm("frmOptions")
+            Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridGlobalParameters")
+            Workbench.ShowTabOf(lGrid)
+            Assert.Equal("Version", lGrid.Rows(0).Cells("ColumnCharDesc").FormattedValue)
+            lGrid.CurrentCell = lGrid.Rows(0).Cells("ColumnValueId")
+            lGrid.BeginEdit(False)
+            Dim lCombo As ComboBox = CType(lGrid.EditingControl, ComboBox)
+            Assert.Equal("000 - Actual", lCombo.GetItemText(lCombo.Items(1)))
+            lCombo.SelectedIndex = 1
+            Workbench.Raise(lCombo, "OnSelectionChangeCommitted")
+            Assert.Equal("Actual", lGrid.Rows(0).Cells("ColumnValueDesc").FormattedValue)
+            Workbench.Press(f, "cmdOK")
+            Dim lSaved = CSettings.LoadGlobalParametersSettings("DEV").GetAspect("CS", "DEV").GetCharacteristic("VERSION")
+            Assert.Equal("000", lSaved.ValueId)
+            Assert.Equal("Actual", lSaved.ValueDesc)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StyleButtonRecoloursTheWorkbookStyle()
+        Using w As New Workbench()
+            w.LogonDemo()
+            w.Workbook.AspectId = "CS"
+            w.Ribbon.btnSettings.PerformClick()
+            Dim f As Form = w.OpenForm("frmOptions")
+            Dim lBefore As Object = w.Workbook.GetStyle(BelriRen.ThisWorkbook.CellStyle.SAPOutput).Interior.Color
+            Dim lPicked As Drawing.Color
+            w.Answer("DialogForm", Sub(d)
+                                       ' The first base colour that differs from the style's (a Mono colour cell keeps it in InternalColor).
+                                       Dim lColor As Func(Of Control, Drawing.Color) = Function(c) CType(c.GetType().GetProperty("InternalColor").GetValue(c), Drawing.Color)
+                                       Dim lCell As Control = Workbench.Controls(Of Control)(d).First(Function(c) c.GetType().Name = "SmallColorControl" AndAlso Drawing.ColorTranslator.ToOle(lColor(c)) <> CInt(lBefore))
+                                       lPicked = lColor(lCell)
+                                       Workbench.Raise(lCell, "OnClick")
+                                       Workbench.Press(d, "OK")
+                                   End Sub)
+            Workbench.ShowTabOf(Workbench.Find(Of Button)(f, "cmdStyle2"))
+            Workbench.Press(f, "cmdStyle2")
+            Assert.Empty(w.Unanswered)
+            Dim lAfter As Object = w.Workbook.GetStyle(BelriRen.ThisWorkbook.CellStyle.SAPOutput).Interior.Color
+            Assert.NotEqual(lBefore, lAfter)
+            Assert.Equal(Drawing.ColorTranslator.ToOle(lPicked), CInt(lAfter))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RefreshCheckBoxSetsTheWorkbookProperty()
         Using w As New Workbench()
             w.LogonDemo()
@@ -144,6 +194,21 @@ Partial Public Class Workbench
         Pump()
         Return Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = aTypeName)
     End Function
+
+    ''' <summary>Raises a control's protected event method (On...) as the user's click or choice does.</summary>
+    Public Shared Sub Raise(aControl As Control, aMethod As String)
+        aControl.GetType().GetMethod(aMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(aControl, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Selects the tab page that holds a control, as the user does to reach it.</summary>
+    Public Shared Sub ShowTabOf(aControl As Control)
+        Dim lPage As Control = aControl
+        Do Until TypeOf lPage Is TabPage
+            lPage = lPage.Parent
+        Loop
+        CType(lPage.Parent, TabControl).SelectedTab = CType(lPage, TabPage)
+        Pump()
+    End Sub
 
     ''' <summary>The text of a message box (a Mono MessageBoxForm keeps it in a private field).</summary>
     Public Shared Function MessageText(aBox As Form) As String
