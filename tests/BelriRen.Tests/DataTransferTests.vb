@@ -10,7 +10,7 @@ Public Class DataTransferTests
     Private Shared ReadOnly m_Hidden As New Dictionary(Of String, String) From {{"VERSION", "000"}, {"COAREA", "1000"}, {"ACCOUNT", "430000"}, {"KEYFIG", "AMOUNT"}}
 
     Private Shared Sub Logon(w As Workbench)
-        w.Session.RunMacro("Logon", "R/3", "DEV", "", "DEMO", "demo", "EN", "", "100")
+        w.LogonDemo()
         Assert.True(w.Workbook.IsConnected)
     End Sub
 

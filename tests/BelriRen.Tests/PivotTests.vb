@@ -5,10 +5,6 @@ Imports Excel = Microsoft.Office.Interop.Excel
 
 <Collection("Workbook")>
 Public Class PivotTests
-    Private Shared Sub Logon(w As Workbench)
-        w.Session.RunMacro("Logon", "R/3", "DEV", "", "DEMO", "demo", "EN", "", "100")
-    End Sub
-
     ''' <summary>btnNewPivot at aCell; frmPivot asks for the aspect (frmAspect) when the workbook has none.</summary>
     Private Shared Function OpenNewPivot(w As Workbench, aCell As String, Optional aAspect As String = Nothing) As BelriRen.frmPivot
         If aAspect IsNot Nothing Then
@@ -78,7 +74,7 @@ Public Class PivotTests
     <Fact>
     Public Sub J32_NewPivotReadsTheAspectAndCreatesATableWithItsDefinition()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
             Assert.Empty(w.Unanswered)
             Assert.Null(PivotForm())
@@ -101,7 +97,7 @@ Public Class PivotTests
     <Fact>
     Public Sub J33_ChangePivotOpensTheStoredDefinitionAndReadsAgain()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
             w.Sheet.Range("C9").Select()
             w.Ribbon.btnChangePivot.PerformClick()
@@ -121,7 +117,7 @@ Public Class PivotTests
     <Fact>
     Public Sub J34_RefreshPivotReadsTheDataAgain()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
             Dim lRecord As XElement = SAPConsBase.CSapSystem.Current.Records("SA").First(Function(r) CStr(r.Attribute("PERIOD")) = "002")
             lRecord.SetAttributeValue("value", "600.00")
@@ -136,7 +132,7 @@ Public Class PivotTests
     <Fact>
     Public Sub J35_DeletePivotClearsItsRangeAndRemovesItsDefinition()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
             w.Answer("BelriRen", Sub(f)
                                                   Assert.Contains("SALES", MessageText(f))
@@ -154,7 +150,7 @@ Public Class PivotTests
     <Fact>
     Public Sub ACellOutsideSeveralPivotsLetsTheUserChooseOne()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             CreateSalesPivot(w, "B2", "FIRST")
             CreateSalesPivot(w, "J2", "SECOND")
             Assert.Equal({"FIRST", "SECOND"}, Pivots(w))
@@ -178,7 +174,7 @@ Public Class PivotTests
     <Fact>
     Public Sub MultiValuedCharacteristicsGiveTheirCrossProductScaledByDecimals()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             Dim lForm As BelriRen.frmPivot = OpenNewPivot(w, "B2", "SA")
             PickValues(w, lForm, "Version", 2)
             PickValues(w, lForm, "Customer", 1)
@@ -195,7 +191,7 @@ Public Class PivotTests
     <Fact>
     Public Sub MassAspectKeepsOnlyLinesWithDataAndCanAddAChart()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             Dim lForm As BelriRen.frmPivot = OpenNewPivot(w, "B2", "CS")
             Dim lLegend As String() = Nothing
             w.Answer("frmLegend", Sub(f)
@@ -230,7 +226,7 @@ Public Class PivotTests
     <Fact>
     Public Sub NewPivotIsRefusedWithoutValuesOrWithTheWorkbooksOwnPassword()
         Using w As New Workbench()
-            Logon(w)
+            w.LogonDemo()
             Dim lForm As BelriRen.frmPivot = OpenNewPivot(w, "B2", "SA")
             Dim lMessage As String = Nothing
             w.Answer("BelriRen", Sub(f)
