@@ -78,7 +78,7 @@ Partial Friend Class CMatrixHeaderCollection
 		Next
 	End Sub
 
-	Private Sub CheckBackup()
+	Friend Sub CheckBackup()
 		''' sanity check(s)
 		If (m_SapWorkbook Is Nothing) Then
 			Throw New InvalidOperationException("Cannot work with persistance inside CMatrixHeaderCollection object without valid CSapWorkbook instance.")

@@ -484,6 +484,8 @@ Friend Class Main
             ' Minimal save mode writes only the settings that differ from the inherited
             ' configuration.
             mTextSet.CurrentConfiguration.Save(System.Configuration.ConfigurationSaveMode.Minimal)
+            ' Matrix definitions that differ from their saved backups are offered for undo once connected.
+            GLOBALS.ThisWorkbook.MatrixHeaders.CheckBackup()
             ' F4Key check because can have to be removed when backup on connect
             ' Makes standard Excel F4 not dissapper when not connected
             GLOBALS.ThisWorkbook.SetF4Key(GLOBALS.ThisWorkbook.F4Key)

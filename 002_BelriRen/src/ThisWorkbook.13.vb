@@ -87,7 +87,8 @@ Partial Public NotInheritable Class ThisWorkbook
         MatrixHeaders.Save()
         Structures.Save()
         ActiveMatrixes.Save()
-        LockInfo.Save()
+        ' Lock details are stored only for a released (locked) workbook: logon then offers its matrix backups.
+        If LockInfo.Released = Date.MinValue Then LockInfoStorage = Nothing Else LockInfo.Save()
         LineLayouts.Save()
         JobCollection.Save()
     End Sub

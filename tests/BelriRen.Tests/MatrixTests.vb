@@ -60,7 +60,7 @@ Partial Public Class Workbench
     End Sub
 
     ''' <summary>Key and text of all nodes of the form's tree view.</summary>
-    Public Shared Function TreeText(aForm As Form) As String
+    Public Shared Function TreeText(aForm As Form, Optional aTree As String = "tvMain") As String
         Dim lTexts As New List(Of String)
         Dim lAdd As Action(Of TreeNodeCollection) = Nothing
         lAdd = Sub(n)
@@ -69,7 +69,7 @@ Partial Public Class Workbench
                        lAdd(lNode.Nodes)
                    Next
                End Sub
-        lAdd(Find(Of TreeView)(aForm, "tvMain").Nodes)
+        lAdd(Find(Of TreeView)(aForm, aTree).Nodes)
         Return String.Join(Environment.NewLine, lTexts)
     End Function
 
@@ -260,6 +260,32 @@ Public Class MatrixTests
             Assert.Equal("AMOUNT", lHeader.Characteristics.Single(Function(c) c.CharId = "KEYFIG").Value)
             Assert.Equal("$B$3:$B$5", CStr(w.Workbook.GetAppRange(lHeader.Characteristics.Single(Function(c) c.CharId = "COSTCENTER").Value).Address))
             Assert.Equal("Matrix1", w.Workbook.ActiveMatrixes.GetActiveMatrixName(w.Sheet.CodeName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogonToAReopenedLockedWorkbookOffersItsMatrixBackupsForUndoOnly()
+        Dim lFile As String
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            WorkbookEventTests.LockDialog(w, "secret")
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            lFile = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "released.xlsx")
+            CType(w.Workbook.InnerObject, Excel.Workbook).SaveAs(lFile)
+        End Using
+        Using w As New Workbench(lFile)
+            Dim lTree As String = Nothing
+            Dim lCanAccept As Boolean = True
+            w.Answer("frmUndo", Sub(f)
+                                    lTree = Workbench.TreeText(f, "tvList")
+                                    lCanAccept = Workbench.Controls(Of ToolStrip)(f).Single().Items("btnAccept").Available
+                                    Workbench.Press(f, "cmdOK")
+                                End Sub)
+            w.LogonDemo()
+            Assert.Empty(w.Unanswered)
+            Assert.Contains("Matrix1", lTree)
+            Assert.False(lCanAccept)
+            Assert.True(w.Workbook.IsConnected)
         End Using
     End Sub
 

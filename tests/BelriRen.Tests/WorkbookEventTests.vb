@@ -18,7 +18,7 @@ Public Class WorkbookEventTests
         Return If(lField Is Nothing, aForm.Text, CStr(lField.GetValue(aForm)))
     End Function
 
-    Private Shared Sub LockDialog(w As Workbench, aPassword As String, Optional aRepeat As String = Nothing)
+    Friend Shared Sub LockDialog(w As Workbench, aPassword As String, Optional aRepeat As String = Nothing)
         w.Answer("frmLockUnlock", Sub(f)
                                       Workbench.Fill(f, "txtPwd1", aPassword)
                                       If Workbench.Find(Of TextBox)(f, "txtPwd2").Enabled Then Workbench.Fill(f, "txtPwd2", If(aRepeat, aPassword))
