@@ -56,17 +56,20 @@ Friend NotInheritable Class CGetSetDataAndVectors
             If aOutputRow <> 0 Then Clip(aOutputRow, aStartRow, lSelection.Row, lSelection.Rows.Count)
             If aOutputCol <> 0 Then Clip(aOutputCol, aStartColumn, lSelection.Column, lSelection.Columns.Count)
         End If
-        For lRow As Integer = aOutputRow To aOutputRow + aStartRow - 1
-            For Each lKey In aMatrixHeader.GetKeyRanges(DirectionType.Horizontal)
-                aVectors.Add(NewVector(lKey.Key.CharId, DirectionType.Horizontal, lKey.Value.Worksheet.GetCell(lRow, lKey.Value.Column)))
-            Next
-        Next
-        For lCol As Integer = aOutputCol To aOutputCol + aStartColumn - 1
-            For Each lKey In aMatrixHeader.GetKeyRanges(DirectionType.Vertical)
-                aVectors.Add(NewVector(lKey.Key.CharId, DirectionType.Vertical, lKey.Value.Worksheet.GetCell(lKey.Value.Row, lCol)))
-            Next
-        Next
+        AddKeyVectors(aMatrixHeader, aVectors, DirectionType.Horizontal, aOutputRow, aStartRow)
+        AddKeyVectors(aMatrixHeader, aVectors, DirectionType.Vertical, aOutputCol, aStartColumn)
         AddHiddenVectors(aMatrixHeader, aVectors)
+    End Sub
+
+    ''' <summary>
+    ''' One vector per key of aDirection on each of the data lines aFirst .. aFirst+aCount-1.
+    ''' </summary>
+    Private Shared Sub AddKeyVectors(ByVal aMatrixHeader As CMatrixHeader, ByVal aVectors As List(Of CVector), ByVal aDirection As DirectionType, ByVal aFirst As Integer, ByVal aCount As Integer)
+        For lLine As Integer = aFirst To aFirst + aCount - 1
+            For Each lKey In aMatrixHeader.GetKeyRanges(aDirection)
+                aVectors.Add(NewVector(lKey.Key.CharId, aDirection, CMatrixHeader.GetKeyCell(lKey.Value, aDirection, lLine)))
+            Next
+        Next
     End Sub
 
     ''' <summary>
@@ -90,11 +93,7 @@ Friend NotInheritable Class CGetSetDataAndVectors
         For Each lKey In aMatrixHeader.GetKeyRanges(DirectionType.Horizontal)
             aVectors.Add(NewVector(lKey.Key.CharId, DirectionType.Horizontal, lKey.Value.Worksheet.GetCell(lKey.Value.Row, lKey.Value.Column)))
         Next
-        For lCol As Integer = aOutputCol To aOutputCol + aColCount - 1
-            For Each lKey In aMatrixHeader.GetKeyRanges(DirectionType.Vertical)
-                aVectors.Add(NewVector(lKey.Key.CharId, DirectionType.Vertical, lKey.Value.Worksheet.GetCell(lKey.Value.Row, lCol)))
-            Next
-        Next
+        AddKeyVectors(aMatrixHeader, aVectors, DirectionType.Vertical, aOutputCol, aColCount)
         AddHiddenVectors(aMatrixHeader, aVectors)
     End Sub
 

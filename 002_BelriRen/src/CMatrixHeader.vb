@@ -254,6 +254,14 @@ Friend Class CMatrixHeader
     End Function
 
     ''' <summary>
+    ''' The cell of the key range aKey on data line aLine: in that row for Horizontal keys, in that
+    ''' column for Vertical ones.
+    ''' </summary>
+    Friend Shared Function GetKeyCell(ByVal aKey As Excel.Range, ByVal aDirection As DirectionType, ByVal aLine As Integer) As Excel.Range
+        Return If(aDirection = DirectionType.Horizontal, aKey.Worksheet.GetCell(aLine, aKey.Column), aKey.Worksheet.GetCell(aKey.Row, aLine))
+    End Function
+
+    ''' <summary>
     ''' First data line and number of lines along one axis, taken from the key ranges of aDirection
     ''' (rows for Horizontal, columns for Vertical). 0 when the matrix has no keys of that direction.
     ''' </summary>
@@ -375,13 +383,10 @@ Friend Class CMatrixHeader
         For lLine As Integer = lFirst To lFirst + lCount - 1
             Dim lIsFree As Boolean = True
             For Each lKey In lKeys
-                Dim lSheet As Excel.Worksheet = lKey.Value.Worksheet
-                Dim lCell As Excel.Range = If(aDirection = DirectionType.Horizontal, lSheet.GetCell(lLine, lKey.Value.Column), lSheet.GetCell(lKey.Value.Row, lLine))
-                If Not String.IsNullOrEmpty(CStr(lCell.Formula)) Then lIsFree = False
+                If Not String.IsNullOrEmpty(CStr(GetKeyCell(lKey.Value, aDirection, lLine).Formula)) Then lIsFree = False
             Next
             If lIsFree Then
-                Dim lAddress As String = GetSheet().GetCellAddress(If(aDirection = DirectionType.Horizontal, lLine, 1), If(aDirection = DirectionType.Horizontal, 1, lLine))
-                lFree.Add(If(aDirection = DirectionType.Horizontal, lLine.ToString(Globalization.CultureInfo.InvariantCulture), lAddress.TrimEnd("1"c)))
+                lFree.Add(If(aDirection = DirectionType.Horizontal, lLine.ToString(Globalization.CultureInfo.InvariantCulture), GetSheet().GetCellAddress(1, lLine).TrimEnd("1"c)))
             End If
         Next
         Return String.Join(",", lFree)

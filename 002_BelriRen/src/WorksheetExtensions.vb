@@ -28,12 +28,7 @@ Friend Module WorksheetExtensions
     ''' </summary>
     <Extension()> _
     Public Function GetCellAddress(ByVal aSheet As Excel.Worksheet, ByVal aRow As Integer, ByVal aCol As Integer) As String
-        Dim lColumn As String = String.Empty
-        Do While aCol > 0
-            lColumn = ChrW(AscW("A"c) + (aCol - 1) Mod 26) & lColumn
-            aCol = (aCol - 1) \ 26
-        Loop
-        Return lColumn & aRow.ToString(Globalization.CultureInfo.InvariantCulture)
+        Return CStr(aSheet.GetCell(aRow, aCol).Address(False, False))
     End Function
 
     <Extension()> _
