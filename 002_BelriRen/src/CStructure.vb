@@ -115,7 +115,7 @@ Friend Class CStructure
     ''' Lets the user pick another hierarchy or set (a single value for other types) for aValue.
     ''' </summary>
     Public Sub ShowF4(ByVal aAspectId As String, ByVal aCharId As String, ByVal aValue As CStructureCharValue)
-        Dim lDeps As List(Of CCharIdValueId) = GetDependencies(aValue)
+        Dim lDeps As List(Of CCharIdValueId) = GetDependencies(aValue, GetKeyFormula())
         Dim lList As List(Of CValue)
         If IsHierarchy(aValue.ObjectType) Then
             lList = Globals.ThisWorkbook.SAPConnection.CharHierarchyList(aAspectId, aCharId, lDeps).ToList()
@@ -171,14 +171,20 @@ Friend Class CStructure
     End Function
 
     ''' <summary>
-    ''' The compound values ("@"-joined, in the order of the characteristic's dependencies).
+    ''' The SAPCell formula of the structure's first key cell (one without a text reference), or Nothing.
     ''' </summary>
-    Private Function GetDependencies(ByVal aValue As CStructureCharValue) As List(Of CCharIdValueId)
+    Private Function GetKeyFormula() As CSapCellFormula
+        Return GetCells().Select(Function(c) CSapCellFormula.ParseFormula(CStr(c.Formula))).FirstOrDefault(Function(f) String.IsNullOrEmpty(f.Reference))
+    End Function
+
+    ''' <summary>
+    ''' The compound values ("@"-joined, in the order of the key formula's dependencies aKey.CompCharId).
+    ''' </summary>
+    Private Shared Function GetDependencies(ByVal aValue As CStructureCharValue, ByVal aKey As CSapCellFormula) As List(Of CCharIdValueId)
         Dim lDeps As New List(Of CCharIdValueId)
-        Dim lKey As CSapCellFormula = GetCells().Select(Function(c) CSapCellFormula.ParseFormula(CStr(c.Formula))).FirstOrDefault(Function(f) String.IsNullOrEmpty(f.Reference))
-        If lKey Is Nothing OrElse String.IsNullOrEmpty(lKey.CompCharId) Then Return lDeps
-        Dim lIds() As String = lKey.CompCharId.Split("@"c)
-        Dim lValues() As String = If(aValue.CompoundCharVal, lKey.CompoundChar).Split("@"c)
+        If aKey Is Nothing OrElse String.IsNullOrEmpty(aKey.CompCharId) Then Return lDeps
+        Dim lIds() As String = aKey.CompCharId.Split("@"c)
+        Dim lValues() As String = If(aValue.CompoundCharVal, aKey.CompoundChar).Split("@"c)
         ' frmValue keeps them with their char ids ("A@1@B@2").
         If lValues.Length = 2 * lIds.Length AndAlso lValues(0) = lIds(0) Then lValues = lValues.Where(Function(v, i) i Mod 2 = 1).ToArray()
         For i As Integer = 0 To Math.Min(lIds.Length, lValues.Length) - 1
@@ -214,12 +220,15 @@ Friend Class CStructure
     ''' they run along a row.
     ''' </summary>
     Public Function GetDirection() As DirectionType
-        Dim lCells As List(Of Excel.Range) = GetCells()
-        If lCells.Count = 0 Then Return DirectionType.None
-        If lCells.Select(Function(c) c.Column).Distinct().Count() < lCells.Select(Function(c) c.Row).Distinct().Count() Then
+        Return GetDirection(GetCells())
+    End Function
+
+    Private Shared Function GetDirection(ByVal aCells As List(Of Excel.Range)) As DirectionType
+        If aCells.Count = 0 Then Return DirectionType.None
+        If aCells.Select(Function(c) c.Column).Distinct().Count() < aCells.Select(Function(c) c.Row).Distinct().Count() Then
             Return DirectionType.Horizontal
         End If
-        Return If(lCells.Count > 1, DirectionType.Vertical, DirectionType.None)
+        Return If(aCells.Count > 1, DirectionType.Vertical, DirectionType.None)
     End Function
 
     Public Function ShSelect(ByVal aMatrixHeader As CMatrixHeader) As Excel.Range
@@ -237,8 +246,9 @@ Friend Class CStructure
     ''' </summary>
     Private Function GetMembers(ByVal aAspectId As String, ByVal aChar As CStructureChar, ByVal aTemplate As CSapCellFormula, Optional ByVal aTextType As TextType = TextType.None) As List(Of CSapCellFormula)
         Dim lMembers As New List(Of CSapCellFormula)
+        Dim lKey As CSapCellFormula = GetKeyFormula()
         For Each lValue As CStructureCharValue In aChar.Values
-            Dim lDeps As List(Of CCharIdValueId) = GetDependencies(lValue)
+            Dim lDeps As List(Of CCharIdValueId) = GetDependencies(lValue, lKey)
             If IsHierarchy(lValue.ObjectType) Then
                 Dim lLevel As Integer = -1
                 For Each lLine As CHryValue In Globals.ThisWorkbook.SAPConnection.HierarchyValues(aAspectId, aChar.CharId, lValue.Value, lDeps, aTextType, False)
@@ -287,7 +297,7 @@ Friend Class CStructure
         If lHeader Is Nothing OrElse lCells.Count = 0 OrElse m_Chars.Count = 0 OrElse Not Globals.ThisWorkbook.IsConnected Then Exit Sub
         Dim lKeyCells As List(Of Excel.Range) = lCells.Where(Function(c) String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(c.Formula)).Reference)).ToList()
         If lKeyCells.Count = 0 Then Exit Sub
-        Dim lDown As Boolean = (GetDirection() <> DirectionType.Vertical)
+        Dim lDown As Boolean = (GetDirection(lCells) <> DirectionType.Vertical)
         Dim lTemplate As CSapCellFormula = CSapCellFormula.ParseFormula(CStr(lKeyCells(0).Formula))
         Dim lTextCell As Excel.Range = lCells.FirstOrDefault(Function(c) Not String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(c.Formula)).Reference))
         Dim lTextTemplate As CSapCellFormula = If(lTextCell Is Nothing, Nothing, CSapCellFormula.ParseFormula(CStr(lTextCell.Formula)))
