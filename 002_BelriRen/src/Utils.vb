@@ -41,6 +41,20 @@ Friend Module Utils
     End Sub
 
     ''' <summary>
+    ''' Shows the error of a dialog's handler: a CSapWorkbookException with its own icon (nothing for
+    ''' MessageBoxIcon.None), any other exception logged and shown as an error.
+    ''' </summary>
+    Friend Sub ShowError(ByVal aLog As SAPConsBase.Logging.ILog, ByVal aMethod As String, ByVal aException As Exception)
+        Dim lWorkbookException As CSapWorkbookException = TryCast(aException, CSapWorkbookException)
+        If lWorkbookException Is Nothing Then
+            aLog.Error(aMethod, aException)
+            MessageBox.Show(aException.Message, Declaration.R3Text("SAX", Nothing), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf lWorkbookException.MessageIcon <> MessageBoxIcon.None Then
+            MessageBox.Show(aException.Message, Declaration.R3Text("SAX", Nothing), MessageBoxButtons.OK, lWorkbookException.MessageIcon)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Applies the fonts and the zoom saved in the options.
     ''' </summary>
     Friend Sub SetFontSettings(ByVal aForm As Form)

@@ -134,7 +134,7 @@ Friend Class frmJobManager
                 RefreshJobs()
             End If
         Catch ex As Exception
-            ShowError("cmdNew_Click", ex)
+            Utils.ShowError(m_Log, "cmdNew_Click", ex)
         End Try
     End Sub
 
@@ -145,7 +145,7 @@ Friend Class frmJobManager
                 RefreshJobs()
             End If
         Catch ex As Exception
-            ShowError("cmdEdit_Click", ex)
+            Utils.ShowError(m_Log, "cmdEdit_Click", ex)
         End Try
     End Sub
 
@@ -156,7 +156,7 @@ Friend Class frmJobManager
                 RefreshJobs()
             End If
         Catch ex As Exception
-            ShowError("cmdDelete_Click", ex)
+            Utils.ShowError(m_Log, "cmdDelete_Click", ex)
         End Try
     End Sub
 
@@ -166,21 +166,12 @@ Friend Class frmJobManager
                 RunJob(CurrentJob.Name)
             End If
         Catch ex As Exception
-            ShowError("cmdRun_Click", ex)
+            Utils.ShowError(m_Log, "cmdRun_Click", ex)
         End Try
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdClose.Click
         Close()
-    End Sub
-
-    Private Sub ShowError(ByVal aMethod As String, ByVal aException As Exception)
-        Dim lWorkbookException As CSapWorkbookException = TryCast(aException, CSapWorkbookException)
-        If lWorkbookException IsNot Nothing AndAlso lWorkbookException.MessageIcon = MessageBoxIcon.None Then
-            Exit Sub
-        End If
-        m_Log.Error(aMethod, aException)
-        MessageBox.Show(aException.Message, Declaration.R3Text("SAX", Nothing), MessageBoxButtons.OK, If(lWorkbookException Is Nothing, MessageBoxIcon.Error, lWorkbookException.MessageIcon))
     End Sub
 
     Private Sub frmJobManager_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing

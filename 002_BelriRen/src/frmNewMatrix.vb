@@ -208,7 +208,7 @@ Friend Class frmNewMatrix
             lChar.ValueId = String.Empty
             lChar.ValueDesc = String.Empty
         Catch ex As Exception
-            ShowError("cmdConfirm_Click", ex)
+            Utils.ShowError(m_Logger, "cmdConfirm_Click", ex)
         End Try
     End Sub
 
@@ -235,7 +235,7 @@ Friend Class frmNewMatrix
             DialogResult = DialogResult.OK
             Close()
         Catch ex As Exception
-            ShowError("cmdOK_Click", ex)
+            Utils.ShowError(m_Logger, "cmdOK_Click", ex)
         End Try
     End Sub
 
@@ -260,7 +260,7 @@ Friend Class frmNewMatrix
                     lMatrixHeader.Characteristics.Add(lChar)
                 End If
                 If Not String.IsNullOrEmpty(lFormChar.SheetSource) Then
-                    If m_IsLdCopy AndAlso Globals.ThisWorkbook.Names.Cast(Of Excel.Name)().Any(Function(p) String.Compare(p.Name, lFormChar.SheetSource, StringComparison.InvariantCulture) = 0) Then
+                    If m_IsLdCopy AndAlso Globals.ThisWorkbook.TryGetExcelName(lFormChar.SheetSource) IsNot Nothing Then
                         lChar.Value = Globals.ThisWorkbook.GetAppRangeValue(lFormChar.SheetSource)
                     Else
                         CSapRange.CreateRange(lFormChar.SheetSource, lCharId, lMatrixHeader, True, True, False, True)
@@ -283,14 +283,6 @@ Friend Class frmNewMatrix
 
     Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
         Close()
-    End Sub
-
-    Private Sub ShowError(ByVal aMethod As String, ByVal aException As Exception)
-        Dim lWorkbookException As CSapWorkbookException = TryCast(aException, CSapWorkbookException)
-        If lWorkbookException Is Nothing Then
-            m_Logger.Error(aMethod, aException)
-        End If
-        MessageBox.Show(aException.Message, Declaration.R3Text("SAX", Nothing), MessageBoxButtons.OK, If(lWorkbookException Is Nothing, MessageBoxIcon.Error, lWorkbookException.MessageIcon))
     End Sub
 
     Private Sub frmNewMatrix_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
