@@ -145,6 +145,8 @@ Friend Class frmChangeMatrix
 
     ' This call is required by the designer.
     InitializeComponent()
+    ' Mono grows an auto-sized box around a filling panel without end, squeezing the grid.
+    RefEditTableLayoutPanel.Dock = DockStyle.Top
 
     m_Worksheet = Globals.ThisWorkbook.ActiveWorksheet
     If m_Worksheet Is Nothing Then

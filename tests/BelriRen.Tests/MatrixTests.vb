@@ -122,6 +122,27 @@ Public Class MatrixTests
     End Sub
 
     <Fact>
+    Public Sub ChangeMatrixShowsAllRowsAndPicksOneAfterTheSettingsTab()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Ribbon.btnDataMatrixChange.PerformClick()
+            Workbench.Pump()
+            Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmChangeMatrix)().Single()
+            Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridCharacteristics")
+            Dim lTabs As TabControl = Workbench.Find(Of TabControl)(f, "TabControlChangeMatrix")
+            lTabs.SelectedTab = Workbench.Find(Of TabPage)(f, "Tab3_Settings")
+            Workbench.Pump()
+            lTabs.SelectedTab = Workbench.Find(Of TabPage)(f, "Tab1_Characteristics")
+            Workbench.Pump()
+            Assert.Equal(lGrid.Rows.Count, lGrid.DisplayedRowCount(False))
+            Workbench.ClickCell(lGrid, lGrid.Rows.Count - 1, 0)
+            Assert.Equal("AMOUNT", Workbench.Find(Of BelriRen.CRefEdit)(f, "RefEdit").Address)
+            ' The empty sign box of the Settings tab (the sign stand-in's fault) refuses Cancel, so the form is disposed here.
+            f.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CheckListsADanglingNameAndAMissingStyleAndRepairMendsThem()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = w.NewCostCentreMatrix()
