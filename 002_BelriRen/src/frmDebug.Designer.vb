@@ -137,7 +137,7 @@ Partial Class frmDebug
         Me.TableLayoutPanel3.Controls.Add(Me.Label2, 0, 2)
         Me.TableLayoutPanel3.Controls.Add(Me.cboxTraceLevel, 1, 2)
         Me.TableLayoutPanel3.Controls.Add(Me.Label1, 0, 1)
-        Me.TableLayoutPanel3.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel3.Dock = System.Windows.Forms.DockStyle.Top
         Me.TableLayoutPanel3.Location = New System.Drawing.Point(3, 16)
         Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
         Me.TableLayoutPanel3.RowCount = 3
@@ -224,7 +224,7 @@ Partial Class frmDebug
         Me.TableLayoutPanel4.ColumnCount = 1
         Me.TableLayoutPanel4.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.TableLayoutPanel4.Controls.Add(Me.chboxTraceAccess, 0, 0)
-        Me.TableLayoutPanel4.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel4.Dock = System.Windows.Forms.DockStyle.Top
         Me.TableLayoutPanel4.Location = New System.Drawing.Point(3, 16)
         Me.TableLayoutPanel4.Name = "TableLayoutPanel4"
         Me.TableLayoutPanel4.RowCount = 1
@@ -262,7 +262,7 @@ Partial Class frmDebug
         Me.TableLayoutPanel5.Controls.Add(Me.chboxTraceR3, 0, 0)
         Me.TableLayoutPanel5.Controls.Add(Me.chboxTraceNCO, 0, 1)
         Me.TableLayoutPanel5.Controls.Add(Me.chboxDebugABAP, 0, 2)
-        Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TableLayoutPanel5.Dock = System.Windows.Forms.DockStyle.Top
         Me.TableLayoutPanel5.Location = New System.Drawing.Point(3, 16)
         Me.TableLayoutPanel5.Name = "TableLayoutPanel5"
         Me.TableLayoutPanel5.RowCount = 3

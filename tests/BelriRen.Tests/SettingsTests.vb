@@ -169,6 +169,19 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub DebugOptionsOpenWithEveryControlOnTheScreen()
+        Using w As New Workbench()
+            Dim lOnScreen As Boolean
+            w.Answer("frmDebug", Sub(f)
+                                     lOnScreen = Workbench.Controls(Of Control)(f).All(Function(c) Screen.FromControl(f).WorkingArea.Contains(c.RectangleToScreen(c.ClientRectangle)))
+                                     Workbench.Press(f, "btnCancel")
+                                 End Sub)
+            w.Session.RunMacro("ShowDebugOption")
+            Assert.True(lOnScreen)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsTheProgramVersion()
         Using w As New Workbench()
             Dim lVersion As String = Nothing
