@@ -669,7 +669,8 @@ Friend Class frmChangeMatrix
         ' A requested value that is still a plain cell reference gets a range created for it. The
         ' value is then replaced by the name built for this characteristic in this matrix.
         If Not lFormChar.IsSAPRange AndAlso lFormChar.IsRequested AndAlso Globals.ThisWorkbook.IsRangeReferenced(lFormChar.Value) Then
-          ' Create SapRange if it's being added
+          ' Create SapRange if it's being added; CreateRange takes the description from the cache
+          Globals.ThisWorkbook.LocalCache.AddText(String.Empty, lFormChar.CharID, String.Empty, lFormChar.CharName, TextType.CharacteristicLong)
           CSapRange.CreateRange(lFormChar.Value, lFormChar.CharID, m_MatrixHeader, True, False, False, False, False)
           lFormChar.Value = lCharId
         End If

@@ -129,6 +129,8 @@ Friend Class frmNewMatrix
         m_Characteristics.Clear()
         For Each lCharDef As CCharDefinition In Globals.ThisWorkbook.SAPConnection.AspectDefinitionList(m_AspectId)
             If lCharDef.IsVisible Then
+                ' The description is cached as frmPivot does: CSapRange.CreateRange and the dialogs read it from there.
+                Globals.ThisWorkbook.LocalCache.AddText(String.Empty, lCharDef.CharId, String.Empty, lCharDef.Description, TextType.CharacteristicLong)
                 Dim lChar As New CCharUI(lCharDef)
                 Dim lParameter As CGlobalParameterConfigCharacteristicElement = If(lGlobalParameters Is Nothing, Nothing, lGlobalParameters.GetCharacteristic(lCharDef.CharId))
                 If lParameter IsNot Nothing AndAlso Not String.IsNullOrEmpty(lParameter.ValueId) Then

@@ -264,6 +264,29 @@ Public Class MatrixTests
     End Sub
 
     <Fact>
+    Public Sub NewMatrixNamesItsCharacteristicsByTheirDescriptionAlsoAfterReopen()
+        Dim lFile As String
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            lFile = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "names.xlsx")
+            w.Ribbon.btnDataMatrixChange.PerformClick()
+            Workbench.Pump()
+            Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmChangeMatrix)().Single()
+            Dim lNames As String = String.Join("|", Workbench.Find(Of DataGridView)(f, "gridCharacteristics").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).FormattedValue)))
+            Workbench.Press(f, "cmdCancel")
+            Assert.Contains("Cost centre", lNames)
+            CType(w.Workbook.InnerObject, Excel.Workbook).SaveAs(lFile)
+        End Using
+        Using w As New Workbench(lFile)
+            w.LogonDemo()
+            w.Ribbon.btnOriginOfDataActiveMatrix.PerformClick()
+            Workbench.Pump()
+            Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmDoc)().Single()
+            Assert.Contains("Version", Workbench.Find(Of ListView)(f, "lvCharID").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LogonToAReopenedLockedWorkbookOffersItsMatrixBackupsForUndoOnly()
         Dim lFile As String
         Using w As New Workbench()
