@@ -216,11 +216,18 @@ Friend Class CStructure
     End Function
 
     ''' <summary>
-    ''' Horizontal when the structure's cells run down a column (one matrix row each), Vertical when
+    ''' Horizontal when the structure's key cells run down a column (one matrix row each), Vertical when
     ''' they run along a row.
     ''' </summary>
     Public Function GetDirection() As DirectionType
-        Return GetDirection(GetCells())
+        Return GetDirection(GetCells().Where(AddressOf IsKeyCell).ToList())
+    End Function
+
+    ''' <summary>
+    ''' A key cell holds the value; a text cell refers to its key cell and does not count for the direction.
+    ''' </summary>
+    Private Shared Function IsKeyCell(ByVal aCell As Excel.Range) As Boolean
+        Return String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(aCell.Formula)).Reference)
     End Function
 
     Private Shared Function GetDirection(ByVal aCells As List(Of Excel.Range)) As DirectionType
@@ -295,11 +302,11 @@ Friend Class CStructure
         Dim lHeader As CMatrixHeader = GetMatrixHeader()
         Dim lCells As List(Of Excel.Range) = GetCells()
         If lHeader Is Nothing OrElse lCells.Count = 0 OrElse m_Chars.Count = 0 OrElse Not Globals.ThisWorkbook.IsConnected Then Exit Sub
-        Dim lKeyCells As List(Of Excel.Range) = lCells.Where(Function(c) String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(c.Formula)).Reference)).ToList()
+        Dim lKeyCells As List(Of Excel.Range) = lCells.Where(AddressOf IsKeyCell).ToList()
         If lKeyCells.Count = 0 Then Exit Sub
-        Dim lDown As Boolean = (GetDirection(lCells) <> DirectionType.Vertical)
+        Dim lDown As Boolean = (GetDirection(lKeyCells) <> DirectionType.Vertical)
         Dim lTemplate As CSapCellFormula = CSapCellFormula.ParseFormula(CStr(lKeyCells(0).Formula))
-        Dim lTextCell As Excel.Range = lCells.FirstOrDefault(Function(c) Not String.IsNullOrEmpty(CSapCellFormula.ParseFormula(CStr(c.Formula)).Reference))
+        Dim lTextCell As Excel.Range = lCells.FirstOrDefault(Function(c) Not IsKeyCell(c))
         Dim lTextTemplate As CSapCellFormula = If(lTextCell Is Nothing, Nothing, CSapCellFormula.ParseFormula(CStr(lTextCell.Formula)))
         Dim lMembers As List(Of CSapCellFormula) = GetMembers(lHeader.AspectId, m_Chars(0), lTemplate, If(lTextTemplate Is Nothing, lTemplate.TextType, lTextTemplate.TextType))
         For Each lCell As Excel.Range In lCells

@@ -251,6 +251,25 @@ Public Class ValueTests
     End Sub
 
     <Fact>
+    Public Sub J29_RefreshKeepsTwoMembersShownWithIdDownTheColumn()
+        Using w As New Workbench()
+            StartWithMatrix(w)
+            w.Sheet.Range("B5").Select()
+            Choose(w, {"FRONT"}, Sub(f) Workbench.Find(Of CheckBox)(f, "chkShowID").Checked = True)
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            Click(w.Ribbon.mnuSets, "COSTCENTER")
+            w.Answer("frmStructures", Sub(f)
+                                          Workbench.Press(f, "tsbRefresh")
+                                          Workbench.Press(f, "btnCancel")
+                                      End Sub)
+            w.Ribbon.btnStructures.PerformClick()
+            Wait()
+            Assert.Empty(w.Unanswered)
+            Assert.Equal({"4712", "IT services Europe", "4713", "Sales office Europe"}, {Shown(w, "B5"), Shown(w, "C5"), Shown(w, "B6"), Shown(w, "C6")})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J29_ChangeChoosesAnotherSetAndApplyRewritesTheCells()
         Using w As New Workbench()
             StartWithMatrix(w)
