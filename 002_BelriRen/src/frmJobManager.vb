@@ -74,7 +74,7 @@ Friend Class frmJobManager
                 If lValueId IsNot Nothing Then
                     Globals.ThisWorkbook.AutoUnlock()
                     Try
-                        lTarget.Value = lValueId
+                        lTarget.Formula = New CSapCellFormula With {.ValueId = lValueId}.BuildFormula()
                         For Each lMatrixHeader As CMatrixHeader In Globals.ThisWorkbook.MatrixHeaders.GetMatrixHeaders(False)
                             Main.DownloadMatrix(lMatrixHeader, False, True)
                         Next

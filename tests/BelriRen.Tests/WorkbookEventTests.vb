@@ -307,6 +307,8 @@ Public Class WorkbookEventTests
             w.Session.RunMacro("ExecuteJob", lJob.Name)
             Assert.Equal(lReads + 2, SAPConsBase.CSapSystem.Current.Calls.Where(Function(c) c.StartsWith("GetData")).Count())
             Assert.Equal(lPrinted + 2 * w.Session.Workbook.Worksheets.Count, w.Session.Application.PrintedPages.Count)
+            ' The pass for 000 reads version 000, not 0: F1 shows 000 and cost centre 4711 its figure of that version.
+            Assert.Contains(w.Session.Application.PrintedPages.Skip(lPrinted), Function(p) p.Contains(vbTab & "000" & Environment.NewLine) AndAlso p.Contains(vbTab & "4711" & vbTab & "12500" & vbTab))
             Assert.Equal(CDbl(lJob.ValueIds.Last()), CDbl(w.Sheet.Range("F1").Value))
         End Using
     End Sub
