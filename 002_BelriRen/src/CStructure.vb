@@ -157,6 +157,7 @@ Friend Class CStructure
                 Dim lShown As String = If(lValue.ObjectType = ObjectType.Node OrElse (IsHierarchy(lValue.ObjectType) AndAlso Not String.IsNullOrEmpty(lValue.SubValue)), lValue.SubValue, lValue.Value)
                 lDetail.TypeName = R3Text(If(IsHierarchy(lValue.ObjectType), If(lShown = lValue.Value, "HIE", "NOD"), If(lValue.ObjectType = ObjectType.ChaObjectType, "VAL", "SET")))
                 lDetail.ValueId = If(lShown = lValue.Value, lValue.Value, String.Concat(lValue.SubValue, " (", lValue.Value, ")"))
+                lDetail.Value = lDetail.ValueId
                 lDetail.Description = Globals.ThisWorkbook.LocalCache.GetText(lChar.CharId, lShown, TextType.Medium, If(lValue.CompoundCharVal, String.Empty))
                 lDetails.Add(lDetail)
             Next

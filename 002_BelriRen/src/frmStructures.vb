@@ -431,6 +431,8 @@ Friend Class frmStructures
                     structureDetail.ValueId = String.Concat(structureDetail.StructureValue.SubValue, " (", structureDetail.StructureValue.Value, ")")
                     structureDetail.Description = Globals.ThisWorkbook.LocalCache.GetText(structureDetail.CharId, structureDetail.StructureValue.SubValue, TextType.Medium)
             End Select
+            ' The grid's Value column shows the value id.
+            structureDetail.Value = structureDetail.ValueId
 
             ' The binding source is reset so the grid shows the fields changed above.
             StructureDetailBindingSource.ResetCurrentItem()
