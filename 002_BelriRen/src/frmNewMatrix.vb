@@ -270,6 +270,11 @@ Friend Class frmNewMatrix
                     lChar.Value = lFormChar.ValueId
                 End If
             Next
+            ' Without key ranges the matrix reads one figure: its output cell is the one beside the name.
+            If Not lMatrixHeader.GetKeyRanges(DirectionType.Horizontal).Concat(lMatrixHeader.GetKeyRanges(DirectionType.Vertical)).Any() Then
+                lMatrixHeader.OutputRow = m_ActiveCell.Row
+                lMatrixHeader.OutputCol = m_ActiveCell.Column + 1
+            End If
             lMatrixHeader.RecreateHeaderRange()
             m_ActiveCell.Value = aMatrixName
             Globals.ThisWorkbook.ActiveMatrixes.SetActiveMatrixName(lSheetCodeName, aMatrixName)

@@ -80,6 +80,17 @@ Partial Public Class Workbench
     End Sub
 
 
+    ''' <summary>Deletes the active matrix through Delete matrix; returns the matrix box that the dialog showed.</summary>
+    Friend Function DeleteMatrix() As String
+        Ribbon.btnDeleteMatrix.PerformClick()
+        Pump()
+        Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmDeleteMatrix)().Single()
+        Dim lBox As String = Find(Of BelriRen.CRefEdit)(f, "RefMatrix").Address
+        Press(f, "tsbDelete")
+        Pump()
+        Return lBox
+    End Function
+
     ''' <summary>Drops the answers still waiting (e.g. for a dialog that must not open).</summary>
     Public Sub ForgetAnswers()
         m_Answers.Clear()
@@ -184,12 +195,7 @@ Public Class MatrixTests
     Public Sub DeleteMatrixRemovesItsNamesAndSheetContent()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = w.NewCostCentreMatrix()
-            w.Ribbon.btnDeleteMatrix.PerformClick()
-            Workbench.Pump()
-            Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmDeleteMatrix)().Single()
-            Assert.Equal("$B$2:$D$5", Workbench.Find(Of BelriRen.CRefEdit)(f, "RefMatrix").Address)
-            Workbench.Press(f, "tsbDelete")
-            Workbench.Pump()
+            Assert.Equal("$B$2:$D$5", w.DeleteMatrix())
             Assert.Equal(0, w.Workbook.MatrixHeaders.Count())
             Assert.Null(w.Workbook.TryGetExcelName(lHeader.HeaderRangeName))
             Assert.Null(w.Sheet.Range("B3").Value)
@@ -342,6 +348,21 @@ Public Class MatrixTests
             Assert.Equal("Matrix2", lHeader.MatrixName)
             Assert.Equal("Matrix2", CStr(w.Sheet.Range("A1").Value))
             Assert.Equal(2, w.Workbook.MatrixHeaders.Count())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMatrixOfFixedValuesOnlyImportsItsFigureBesideItsNameAndDeletesIt()
+        Using w As New Workbench()
+            w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "000"}, {"PERIOD", "001"}, {"COAREA", "1000"}, {"KEYFIG", "AMOUNT"}, {"COSTCENTER", "4711"}, {"ACCOUNT", "430000"}})
+            ' An error box would wait for the user; it is closed, so that the check below fails instead.
+            w.Answer("MessageBoxForm", Sub(m) m.Close())
+            w.Ribbon.btnImportDataActiveMatrix.PerformClick()
+            Assert.Equal(12500.0, w.Sheet.Range("B1").Value2)
+            w.ForgetAnswers()
+            Assert.Equal("$B$1", w.DeleteMatrix())
+            Assert.Equal(0, w.Workbook.MatrixHeaders.Count())
+            Assert.Null(w.Sheet.Range("B1").Value)
         End Using
     End Sub
 
