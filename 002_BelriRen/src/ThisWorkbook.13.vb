@@ -118,7 +118,8 @@ Partial Public NotInheritable Class ThisWorkbook
             {r.btnRefreshPivot, "REF"}, {r.btnDeletePivot, "DEL"}, {r.btnDeleteMatrix, "DLT"}, {r.btnRestoreMatrix, "UDO"},
             {r.btnSnapshotWorksheet, "WKS"}, {r.btnSnapshotWorkbook, "WKB"}, {r.btnWriteDataWorksheet, "WKS"},
             {r.btnWriteDataWorkbook, "WKB"}, {r.btnImportDataActiveMatrix, "ATM"}, {r.btnImportDataWorksheet, "WKS"},
-            {r.btnImportDataWorkbook, "WKB"}, {r.btnImportDataStructure, "STN"}}
+            {r.btnImportDataWorkbook, "WKB"}, {r.btnImportDataStructure, "STN"}, {r.btnDataMatrixCheck, "PRF"},
+            {r.btnDataMatrixCheck2, "PRF"}, {r.tabConsolidation, "CON"}}
     End Function
 
     ''' <summary>

@@ -145,7 +145,8 @@ Partial Public NotInheritable Class ThisWorkbook
 
     Public Property TextLogon As String
         Get
-            Return GetStringPropertyValue(TEXT_SAP_LOGON, "")
+            ' A workbook not yet logged on from has none stored: the program text LON then.
+            Return GetStringPropertyValue(TEXT_SAP_LOGON, Declaration.R3Text("LON"))
         End Get
         Set(ByVal value As String)
             SetStringPropertyValue(TEXT_SAP_LOGON, value)

@@ -109,6 +109,20 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub LoggedOffAMacroAsksToLogOnFirst()
+        Using w As New Workbench()
+            Dim lMessage As String = Nothing
+            w.Answer("MessageBoxForm", Sub(m)
+                                           lMessage = Workbench.MessageText(m)
+                                           Workbench.Press(m, "OK")
+                                       End Sub)
+            w.Session.RunMacro("SnapshotWorkbook")
+            Assert.Empty(w.Unanswered)
+            Assert.Equal("Please log on first.", lMessage)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LogonListsTheCharacteristicsAddedToAMatrixInTheMessageLog()
         Using w As New Workbench()
             w.Workbook.MatrixHeaders.NewMatrix(BelriRen.WorksheetExtensions.GetCodeName(w.Sheet), "M1", "SA")
