@@ -173,7 +173,7 @@ Partial Public NotInheritable Class ThisWorkbook
         If Not IsConnected Then Exit Sub
 
         Dim lCell As Office.CommandBar = Application.CommandBars("Cell")
-        Dim lPopup2 As Office.CommandBarPopup = AddPopup(lCell, "MatrixCell, RangeIntersectingMatrix, NormalCell, OneDimRange", R3Text("F44"))
+        Dim lPopup2 As Office.CommandBarPopup = AddPopup(lCell, "MatrixCell, Hierarchy, Structure", R3Text("F44"))
         AddButton(lPopup2, "MatrixCell@", R3Text("SNL"), AddressOf CommandButtonF4Help_Click)
         AddButton(lPopup2, "MatrixCell@S", R3Text("SET"), AddressOf CommandButtonF4Help_Click)
         AddButton(lPopup2, "MatrixCell@H", R3Text("HIE"), AddressOf CommandButtonF4Help_Click)

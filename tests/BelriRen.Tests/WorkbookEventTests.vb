@@ -251,6 +251,16 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
+    Public Sub J44_APlainCellsMenuHasNoEmptyEntry()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            Assert.NotEmpty(RightClick(w, "A3"))
+            Assert.All(w.Session.Application.CommandBars("Cell").Controls.OfType(Of Microsoft.Office.Core.CommandBarPopup)().Where(Function(p) p.Visible),
+                       Sub(p) Assert.Contains(p.Controls.OfType(Of Microsoft.Office.Core.CommandBarButton)(), Function(b) b.Visible))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J45_ShortTextWritesTextFormulasBesideTheKeys()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
