@@ -118,7 +118,8 @@ Partial Public NotInheritable Class ThisWorkbook
             {r.btnRefreshPivot, "REF"}, {r.btnDeletePivot, "DEL"}, {r.btnDeleteMatrix, "DLT"}, {r.btnRestoreMatrix, "UDO"},
             {r.btnSnapshotWorksheet, "WKS"}, {r.btnSnapshotWorkbook, "WKB"}, {r.btnWriteDataWorksheet, "WKS"},
             {r.btnWriteDataWorkbook, "WKB"}, {r.btnImportDataActiveMatrix, "ATM"}, {r.btnImportDataWorksheet, "WKS"},
-            {r.btnImportDataWorkbook, "WKB"}, {r.btnImportDataStructure, "STN"}}
+            {r.btnImportDataWorkbook, "WKB"}, {r.btnImportDataStructure, "STN"}, {r.btnDataMatrixCheck, "PRF"},
+            {r.btnDataMatrixCheck2, "PRF"}, {r.tabConsolidation, "CON"}}
     End Function
 
     ''' <summary>
@@ -172,7 +173,7 @@ Partial Public NotInheritable Class ThisWorkbook
         If Not IsConnected Then Exit Sub
 
         Dim lCell As Office.CommandBar = Application.CommandBars("Cell")
-        Dim lPopup2 As Office.CommandBarPopup = AddPopup(lCell, "MatrixCell, RangeIntersectingMatrix, NormalCell, OneDimRange", R3Text("F44"))
+        Dim lPopup2 As Office.CommandBarPopup = AddPopup(lCell, "MatrixCell, Hierarchy, Structure", R3Text("F44"))
         AddButton(lPopup2, "MatrixCell@", R3Text("SNL"), AddressOf CommandButtonF4Help_Click)
         AddButton(lPopup2, "MatrixCell@S", R3Text("SET"), AddressOf CommandButtonF4Help_Click)
         AddButton(lPopup2, "MatrixCell@H", R3Text("HIE"), AddressOf CommandButtonF4Help_Click)
