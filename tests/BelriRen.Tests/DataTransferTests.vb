@@ -110,7 +110,7 @@ Public Class DataTransferTests
             Dim lHeader As CMatrixHeader = SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"}, True)
             Reply(w, lHeader.SheetCodeName & ":M1", "Yes")
             w.Ribbon.btnImportDataActiveMatrix.PerformClick()
-            w.Sheet.GetCell(3, 2).Value = 1234.5
+            w.Sheet.GetCell(3, 2).Value = -1234.5
             w.Sheet.GetCell(4, 3).Value = 77
             w.Answer("frmUpload", Sub(f)
                                       Workbench.Find(Of CheckBox)(f, "chkTestrun").Checked = False
@@ -122,12 +122,12 @@ Public Class DataTransferTests
             Assert.Empty(w.Unanswered)
             Assert.Contains(Declaration.R3Text("USY"), lTexts.Single())
             Assert.Equal(1, SapCalls("SetData CS test=False"))
-            Assert.Equal(1234.5, Expected("4711", "001"))
+            Assert.Equal(-1234.5, Expected("4711", "001"))
             Assert.Equal(77.0, Expected("4712", "002"))
             w.Sheet.GetCell(3, 2).Value = 0
             Reply(w, lHeader.SheetCodeName & ":M1", "Yes")
             w.Ribbon.btnImportDataActiveMatrix.PerformClick()
-            Assert.Equal(1234.5, CellValue(w, 3, 2))
+            Assert.Equal(-1234.5, CellValue(w, 3, 2))
         End Using
     End Sub
 

@@ -122,6 +122,23 @@ Public Class MatrixTests
     End Sub
 
     <Fact>
+    Public Sub ChangeMatrixShowsTheSignOfANewMatrixAndCancelCloses()
+        Using w As New Workbench()
+            w.NewCostCentreMatrix()
+            w.Ribbon.btnDataMatrixChange.PerformClick()
+            Workbench.Pump()
+            Dim f As Form = Application.OpenForms.OfType(Of BelriRen.frmChangeMatrix)().Single()
+            Workbench.Find(Of TabControl)(f, "TabControlChangeMatrix").SelectedIndex = 1
+            Dim lSign As ComboBox = Workbench.Find(Of ComboBox)(f, "cboSign")
+            lSign.Focus()
+            Assert.Equal(BelriRen.Declaration.R3Text("SN+"), lSign.Text)
+            Workbench.Press(f, "cmdCancel")
+            Workbench.Pump()
+            Assert.Empty(Application.OpenForms.OfType(Of BelriRen.frmChangeMatrix)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CheckListsADanglingNameAndAMissingStyleAndRepairMendsThem()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = w.NewCostCentreMatrix()

@@ -73,13 +73,13 @@ Namespace SAPConsBase
         [Stop]
     End Enum
     Public Enum SignHandlingType
-        AsIs
-        Plus
-        Minus
-        Keep
-        Reverse
-        Invert
-        ReverseIfNegative
+        AsIs = 0
+        Plus = 1
+        Minus = 2
+        Keep = AsIs
+        Reverse = Plus
+        ReverseIfNegative = Plus
+        Invert = Minus
     End Enum
     <Flags> Public Enum UpdateModeType
         ValueUpdate = 1

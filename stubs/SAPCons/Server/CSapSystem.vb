@@ -251,15 +251,10 @@ Namespace SAPConsBase
             Return If(mValue Is Nothing OrElse mValue.Attribute("decimals") Is Nothing, 2, CInt(mValue.Attribute("decimals")))
         End Function
 
+        ''' <summary>Minus (Invert) turns the sign, on reading and writing alike, so that what is written reads back as
+        ''' written; AsIs and Plus (the data set keeps no value with a reversed sign) leave it.</summary>
         Private Shared Function Signed(aValue As Decimal, aSign As SignHandlingType) As Decimal
-            Select Case aSign
-                Case SignHandlingType.Minus, SignHandlingType.Invert
-                    Return -aValue
-                Case SignHandlingType.Plus, SignHandlingType.Reverse, SignHandlingType.ReverseIfNegative
-                    Return Math.Abs(aValue)
-                Case Else
-                    Return aValue
-            End Select
+            Return If(aSign = SignHandlingType.Minus, -aValue, aValue)
         End Function
 
         ''' <summary>Sums the key figure per line over the records fitting the line's vectors (see Lines).</summary>
@@ -320,7 +315,7 @@ Namespace SAPConsBase
                 ElseIf mError <> "" Then
                     mSkipped += 1
                 Else
-                    mWrite.Add(New KeyValuePair(Of Dictionary(Of String, ICollection(Of String)), Decimal)(mFilter, Signed(CDec(mData.Value) / CDec(10 ^ mData.DecimalPlaces), If(aSign = SignHandlingType.Minus OrElse aSign = SignHandlingType.Invert, aSign, SignHandlingType.AsIs))))
+                    mWrite.Add(New KeyValuePair(Of Dictionary(Of String, ICollection(Of String)), Decimal)(mFilter, Signed(CDec(mData.Value) / CDec(10 ^ mData.DecimalPlaces), aSign)))
                 End If
             Next
             aMessage = String.Format("{0} written, {1} not updateable, {2} with errors", If(aTestRun, 0, mWrite.Count), mSkipped, mErrors.Count) & String.Concat(mErrors.Select(Function(e) Environment.NewLine & e))
