@@ -423,6 +423,27 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
+    Public Sub J48_F4HierarchiesOnAHierarchyNodeWritesTheChosenHierarchy()
+        Using w As New Workbench()
+            NewHierarchyMatrix(w, True)
+            Dim lErrors As New List(Of String)
+            w.Answer("frmValue", Sub(f) Workbench.Press(f, "cmdOK"))
+            w.Answer(BelriRen.Declaration.R3Text("SAX"), Sub(f)
+                                                             lErrors.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                                             Workbench.Press(f, "OK")
+                                                         End Sub)
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            MenuButton(RightClick(w, "B4"), "MatrixCell@H").Execute()
+            For i As Integer = 1 To 30
+                Workbench.Pump()
+                Threading.Thread.Sleep(10)
+            Next
+            Assert.Empty(lErrors)
+            Assert.Equal({"EUROPE", "SERVICES", "4711"}, {"B4", "B5", "B6"}.Select(Function(c) BelriRen.CSapCellFormula.ParseFormula(CStr(w.Sheet.Range(c).Formula)).ValueId))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J51_AssignGloballyNamesTheRangeForEachMatrixOfTheAspect()
         Using w As New Workbench()
             w.NewCostCentreMatrix()

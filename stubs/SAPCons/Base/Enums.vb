@@ -84,21 +84,25 @@ Namespace SAPConsBase
     <Flags> Public Enum UpdateModeType
         ValueUpdate = 1
     End Enum
+    ''' <summary>Numbered from the callers: frmValue parses the lazy box's CheckState (0, 1, 2) into it, frmTraceSource
+    ''' reads bit 1 (lazy: the compound key is not written in full) and bit 8 (formatted); CSapRange.F4Help hides the lazy
+    ''' box above LazyPossibleHry (only Hide, which frmValue writes for a hidden box, lies there), disables it below
+    ''' LazyPossibleCompound (the flags of ordinary formulas) and checks it while no LazyPossible bit is set.</summary>
     <Flags> Public Enum LazyCompoundType
-        Aggrid = 1
+        [Default] = 0
+        lcLazy = 1
         CompoundOnly = 2
-        [Default] = 4
+        Aggrid = 4
         Formatted = 8
-        Hide = 16
+        Standard = 16
         Hierarchy = 32
-        LazyPossible = 64
-        LazyPossibleCompound = 128
-        LazyPossibleHry = 256
-        LazyRequested = 512
-        NodeLazy = 1024
-        Standard = 2048
+        NodeLazy = 64
+        LazyRequested = 128
+        LazyPossibleCompound = 256
+        LazyPossibleHry = 512
+        LazyPossible = LazyPossibleCompound Or LazyPossibleHry
+        Hide = 1024
         lcFromSelection = Hierarchy
-        lcLazy = 8192
         lcShortcutsOnly = Hide
     End Enum
     Public Enum DirectionType
