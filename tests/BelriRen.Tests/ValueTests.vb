@@ -163,10 +163,10 @@ Public Class ValueTests
             Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
             WriteCostCentres(w, lHeader, "B5", "4711", "4712")
             w.Sheet.Range("B6").Select()
-            Dim lPreselected As String = Nothing
+            Dim lPreselected As SAPConsBase.CValue = Nothing
             w.Answer("frmValue", Sub(f)
                                      Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridData")
-                                     lPreselected = CType(lGrid.SelectedRows(0).DataBoundItem, SAPConsBase.CValue).ValueId
+                                     lPreselected = CType(lGrid.SelectedRows(0).DataBoundItem, SAPConsBase.CValue)
                                      lGrid.ClearSelection()
                                      lGrid.Rows(2).Selected = True
                                      Workbench.Press(f, "cmdOK")
@@ -174,7 +174,7 @@ Public Class ValueTests
             w.Session.Application.Run(w.Session.Application.OnKeyMacro("^{H}"))
             Wait()
             Assert.Empty(w.Unanswered)
-            Assert.Equal("4712", lPreselected)
+            Assert.Equal({"4712", "IT services Europe"}, {lPreselected.ValueId, lPreselected.Description})
             Assert.Equal("4713", BelriRen.CSapCellFormula.ParseFormula(Formula(w, "B6")).ValueId)
             Assert.Equal("4711", BelriRen.CSapCellFormula.ParseFormula(Formula(w, "B5")).ValueId)
         End Using

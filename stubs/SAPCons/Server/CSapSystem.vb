@@ -118,13 +118,12 @@ Namespace SAPConsBase
 #Region "Master data"
         Private Shared Function TextOf(aValue As XElement, aTextType As TextType) As String
             Select Case aTextType
-                Case TextType.None, TextType.ttNone, TextType.Notext
-                    Return ""
-                Case TextType.Key, TextType.Technical, TextType.ValueId
+                Case TextType.Technical, TextType.ValueId
                     Return CStr(aValue.Attribute("id"))
                 Case TextType.Short
                     Return CStr(aValue.Attribute("short"))
-                Case TextType.Long, TextType.LongText, TextType.BO_TEXT_LONG, TextType.CharacteristicLong
+                Case TextType.Key, TextType.Long, TextType.LongText, TextType.BO_TEXT_LONG, TextType.CharacteristicLong
+                    ' Key (= None): F4 on a key cell lists the values with the descriptions that the menus' list (LongText) shows.
                     Return CStr(aValue.Attribute("long"))
                 Case Else
                     Return CStr(aValue.Attribute("medium"))
