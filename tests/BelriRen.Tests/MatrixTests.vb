@@ -133,7 +133,7 @@ Public Class MatrixTests
     End Sub
 
     <Fact>
-    Public Sub ChangeMatrixShowsAllRowsAndPicksOneAfterTheSettingsTab()
+    Public Sub ChangeMatrixShowsTheSignAndAllRowsAfterTheSettingsTabAndCancelCloses()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.Ribbon.btnDataMatrixChange.PerformClick()
@@ -143,13 +143,17 @@ Public Class MatrixTests
             Dim lTabs As TabControl = Workbench.Find(Of TabControl)(f, "TabControlChangeMatrix")
             lTabs.SelectedTab = Workbench.Find(Of TabPage)(f, "Tab3_Settings")
             Workbench.Pump()
+            Dim lSign As ComboBox = Workbench.Find(Of ComboBox)(f, "cboSign")
+            lSign.Focus()
+            Assert.Equal(BelriRen.Declaration.R3Text("SN+"), lSign.Text)
             lTabs.SelectedTab = Workbench.Find(Of TabPage)(f, "Tab1_Characteristics")
             Workbench.Pump()
             Assert.Equal(lGrid.Rows.Count, lGrid.DisplayedRowCount(False))
             Workbench.ClickCell(lGrid, lGrid.Rows.Count - 1, 0)
             Assert.Equal("AMOUNT", Workbench.Find(Of BelriRen.CRefEdit)(f, "RefEdit").Address)
-            ' The empty sign box of the Settings tab (the sign stand-in's fault) refuses Cancel, so the form is disposed here.
-            f.Dispose()
+            Workbench.Press(f, "cmdCancel")
+            Workbench.Pump()
+            Assert.Empty(Application.OpenForms.OfType(Of BelriRen.frmChangeMatrix)())
         End Using
     End Sub
 
