@@ -392,6 +392,20 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
+    Public Sub J46_GroupingAgainRebuildsTheLevelsWhenTheTopNodeComesFirst()
+        Using w As New Workbench()
+            NewHierarchyMatrix(w, True)
+            ' Summaries above, as frmValue sets them for a hierarchy written with its nodes first.
+            w.Sheet.Outline.SummaryRow = Excel.XlSummaryRow.xlSummaryAbove
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@True").Execute()
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@True").Execute()
+            Assert.Equal({1, 2, 3, 3, 2}, Enumerable.Range(3, 5).Select(Function(r) CInt(w.Sheet.Range("B" & r).EntireRow.OutlineLevel)))
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@False").Execute()
+            Assert.Equal({1, 1, 1, 1, 1}, Enumerable.Range(3, 5).Select(Function(r) CInt(w.Sheet.Range("B" & r).EntireRow.OutlineLevel)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J47_HierarchyFormulaSumsTheChildrenOfEachNode()
         Using w As New Workbench()
             NewHierarchyMatrix(w, True)

@@ -423,7 +423,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property OutlineLevel As Object
             Get
-                Return If(Lines().FirstOrDefault()?.Level, 1)
+                Return Lines().Select(Function(l) l.Level).DefaultIfEmpty(1).Max()
             End Get
             Set(value As Object)
                 For Each l As CLineInfo In Lines()
