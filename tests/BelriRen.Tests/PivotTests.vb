@@ -130,6 +130,23 @@ Public Class PivotTests
     End Sub
 
     <Fact>
+    Public Sub J34_APivotOfTheReopenedWorkbookIsRefreshed()
+        Dim lFile As String = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "pivot.xlsx")
+        Using w As New Workbench()
+            w.LogonDemo()
+            CreateSalesPivot(w, "B2", "SALES")
+            CType(w.Workbook.InnerObject, Excel.Workbook).SaveAs(lFile)
+        End Using
+        Using w As New Workbench(lFile)
+            w.LogonDemo()
+            w.Sheet.Range("C9").Select()
+            w.Ribbon.btnRefreshPivot.PerformClick()
+            Assert.Contains("GetData SA lines=2", SAPConsBase.CSapSystem.Current.Calls)
+            Assert.Equal("000 - Actual data|C100 - Alpha Trading Ltd|AMOUNT - Amount in company currency|11500|11500|", Text(w, 9, 2, 7))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J35_DeletePivotClearsItsRangeAndRemovesItsDefinition()
         Using w As New Workbench()
             w.LogonDemo()

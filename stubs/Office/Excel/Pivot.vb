@@ -59,9 +59,9 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class PivotTable
         Friend ReadOnly m_Cache As PivotCache
         Private ReadOnly m_Sheet As Worksheet
-        Private ReadOnly m_Row, m_Col As Integer
+        Friend ReadOnly m_Row, m_Col As Integer
         Friend ReadOnly m_Fields As New List(Of PivotField)
-        Private m_Drawn As CellRect
+        Friend m_Drawn As CellRect
 
         Friend Sub New(aCache As PivotCache, aSheet As Worksheet, aRow As Integer, aCol As Integer, aName As String)
             m_Cache = aCache : m_Sheet = aSheet : m_Row = aRow : m_Col = aCol : Name = aName
@@ -206,7 +206,7 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class PivotField
         Private ReadOnly m_Table As PivotTable
         Private ReadOnly m_Source As String
-        Private m_Name As String
+        Friend m_Name As String
         Friend m_Orientation As XlPivotFieldOrientation = XlPivotFieldOrientation.xlHidden
         Friend m_Position As Integer
 
@@ -251,7 +251,7 @@ Namespace Microsoft.Office.Interop.Excel
                 m_Table.Render()
             End Set
         End Property
-        Private m_Format As String
+        Friend m_Format As String
     End Class
 
     Public Class PivotTables

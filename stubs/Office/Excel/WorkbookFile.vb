@@ -1,6 +1,6 @@
 ' Stand-in for Excel's workbook file (Microsoft.Office.Interop.Excel): Save/SaveAs write, and Workbooks.Open reads
 ' back, one XML document with the sheets (cells, formulas, cached values, formats, rows, columns), code names,
-' names, styles, custom document properties and the VSTO cached data.
+' names, styles, custom document properties, the VSTO cached data and the pivot tables (name, place, fields).
 Imports System.Globalization
 Imports System.Xml.Linq
 
@@ -61,6 +61,10 @@ Namespace Microsoft.Office.Interop.Excel
                         If(c.Refs Is Nothing OrElse c.Refs.Count = 0, Nothing, New XAttribute("refs", String.Join("|", c.Refs.Where(Function(r) Not r.m_Sheet.m_Deleted).Select(Function(r) QuoteSheet(r.m_Sheet.Name) & "!" & r.Address()))))))
                 Next
                 lSheet.Add(Lines("row", ws.m_RowInfo), Lines("col", ws.m_ColInfo))
+                For Each pt As PivotTable In ws.m_PivotTables
+                    lSheet.Add(New XElement("pivot", New XAttribute("name", pt.Name), New XAttribute("r", pt.m_Row), New XAttribute("c", pt.m_Col), New XAttribute("range", pt.TableRange2.Address()),
+                        pt.m_Fields.Select(Function(f) New XElement("field", New XAttribute("source", f.SourceName), New XAttribute("name", f.m_Name), New XAttribute("orientation", CInt(f.m_Orientation)), New XAttribute("position", f.m_Position), Att("nf", f.m_Format)))))
+                Next
                 lRoot.Add(lSheet)
             Next
             For Each n As Name In aBook.m_Names.m_List
@@ -131,6 +135,11 @@ Namespace Microsoft.Office.Interop.Excel
                 Dim ws As Worksheet = DirectCast(aBook.FindSheet(CStr(e.Attribute("name"))), Worksheet)
                 ws.m_Selection = aBook.Application.TryParseRange(aBook, ws, CStr(e.Attribute("selection")))
                 ws.m_ActiveCell = aBook.Application.TryParseRange(aBook, ws, CStr(e.Attribute("activecell")))
+                For Each p As XElement In e.Elements("pivot")
+                    Dim pt As New PivotTable(New PivotCaches(aBook).Create(XlPivotTableSourceType.xlExternal), ws, CInt(p.Attribute("r")), CInt(p.Attribute("c")), CStr(p.Attribute("name"))) With {.m_Drawn = ws.Range(CStr(p.Attribute("range"))).Bounds}
+                    pt.m_Fields.AddRange(p.Elements("field").Select(Function(f) New PivotField(pt, CStr(f.Attribute("source"))) With {.m_Name = CStr(f.Attribute("name")), .m_Orientation = CType(CInt(f.Attribute("orientation")), XlPivotFieldOrientation), .m_Position = CInt(f.Attribute("position")), .m_Format = CStr(f.Attribute("nf"))}))
+                    ws.m_PivotTables.Add(pt)
+                Next
             Next
             For Each e As XElement In lRoot.Elements("chart").Where(Function(x) x.Attribute("source") IsNot Nothing)
                 DirectCast(aBook.FindSheet(CStr(e.Attribute("name"))), Chart).m_Source = aBook.Application.TryParseRange(aBook, Nothing, CStr(e.Attribute("source")))
