@@ -320,7 +320,8 @@ Friend Class frmLogon
         Try
             Globals.ThisWorkbook.StatusBarText = R3Text("LGP")
             Select Case aLogonData.Type
-                Case LogonType.R3
+                Case LogonType.R3, LogonType.File
+                    ' The trace file of a File entry is written by SAPConsR3, which also replays it.
                     m_SAPConnection = New SAPConsR3.GAXL()
                 Case LogonType.Access
                     m_SAPConnection = New SAPConsAccess.GAXL()

@@ -44,6 +44,36 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub J2_LogonFromATraceFileConnectsToTheSystemAndUserItRecords()
+        Using w As New Workbench()
+            Dim lFile As String = w.TraceTo(True)
+            w.Session.RunMacro("Logon", "R/3", "QAS", "", "PLANNER", "plan2024", "EN", "", "200", "", "")
+            w.Ribbon.btnLogoff.PerformClick()
+            ' The main log first, which holds no R/3 trace, then the trace beside it; the file name box is the dialog's last plain combo box.
+            Dim lMessages As New List(Of String)
+            For Each lPick As String In {lFile, IO.Path.ChangeExtension(lFile, "trc")}
+                w.Answer("SAPConsR3", Sub(f)
+                                          Workbench.Controls(Of ComboBox)(f).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = lPick
+                                          Workbench.Press(f, "Open")
+                                      End Sub)
+                w.Answer("MessageBoxForm", Sub(m)
+                                               lMessages.Add(Workbench.MessageText(m))
+                                               Workbench.Press(m, "OK")
+                                           End Sub)
+            Next
+            w.Answer("frmLogon", Sub(f)
+                                     Workbench.Press(f, "btFileLogon")
+                                     Workbench.Press(f, "btFileLogon")
+                                     If f.DialogResult <> DialogResult.OK Then f.Close()
+                                 End Sub)
+            w.Ribbon.btnLogon.PerformClick()
+            Assert.Equal({"Could not connect to database." & Environment.NewLine & lFile & " is not a trace of SAPConsR3"}, lMessages)
+            Assert.True(w.Workbook.IsConnected)
+            Assert.Contains("PLANNER @ QAS", w.Session.Application.Caption)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LogonIsLeftWithoutConnectionForAnUnknownBackendOrACancelledDialog()
         Using w As New Workbench()
             w.Session.RunMacro("Logon", "Oracle", "DEV", "", "DEMO", "demo", "EN", "", "100", "", "")

@@ -131,14 +131,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub DebugOptionsTraceToTheChosenFileAtTheChosenLevel()
         Using w As New Workbench()
-            Dim lFile As String = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "trace.log")
-            w.Answer("frmDebug", Sub(f)
-                                     Workbench.Find(Of CheckBox)(f, "chboxTrace").Checked = True
-                                     Workbench.Fill(f, "edTraceFile", lFile)
-                                     Workbench.Find(Of ComboBox)(f, "cboxTraceLevel").SelectedIndex = 3
-                                     Workbench.Press(f, "btnOk")
-                                 End Sub)
-            w.Session.RunMacro("ShowDebugOption")
+            Dim lFile As String = w.TraceTo(False)
             Assert.Empty(w.Unanswered)
             w.LogonDemo()
             Assert.Contains("Logon, workbook=", IO.File.ReadAllText(lFile))
@@ -188,6 +181,20 @@ Partial Public Class Workbench
     Public Sub LogonDemo()
         Session.RunMacro("Logon", "R/3", "DEV", "", "DEMO", "demo", "EN", "", "100", "", "")
     End Sub
+
+    ''' <summary>Turns tracing on at level Info into trace.log of the settings folder through frmDebug (ShowDebugOption); returns the file.</summary>
+    Public Function TraceTo(aTraceR3 As Boolean) As String
+        Dim lFile As String = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "trace.log")
+        Answer("frmDebug", Sub(f)
+                               Find(Of CheckBox)(f, "chboxTrace").Checked = True
+                               Fill(f, "edTraceFile", lFile)
+                               Find(Of ComboBox)(f, "cboxTraceLevel").SelectedIndex = 3
+                               Find(Of CheckBox)(f, "chboxTraceR3").Checked = aTraceR3
+                               Press(f, "btnOk")
+                           End Sub)
+        Session.RunMacro("ShowDebugOption")
+        Return lFile
+    End Function
 
     ''' <summary>The open (non-modal) form of the type named, after the pending messages ran.</summary>
     Public Function OpenForm(aTypeName As String) As Form

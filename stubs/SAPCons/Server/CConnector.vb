@@ -27,11 +27,13 @@ Namespace SAPConsBase
 
         Public Function Logon(ByRef aLogonData As CLogonData) As Boolean Implements ISAPConsConnector.Logon
             Dim mSystem As CSapSystem = OpenSystem(aLogonData)
-            m_Log.Info(String.Format("Logon {0} @ {1}", aLogonData.User, aLogonData.SystemId))
-            If Not mSystem.CheckUser(aLogonData.User, aLogonData.Password) Then
+            ' A replayed trace holds no password: its user must only be known to the system.
+            If Not mSystem.CheckUser(aLogonData.User, aLogonData.Password, aLogonData.Type = LogonType.File) Then
                 m_Log.Warn("Logon rejected: " & aLogonData.User)
                 Return False
             End If
+            ' The trace keeps what a replay logs on with (SAPConsR3.GAXL.ReadTrace), never the password.
+            m_Log.Info(String.Format("Logon {0} @ {1}", aLogonData.User, aLogonData.SystemId) & If(String.IsNullOrEmpty(aLogonData.Client), "", " client " & aLogonData.Client))
             m_System = mSystem
             m_User = aLogonData.User
             m_Database = aLogonData.SystemId

@@ -46,8 +46,8 @@ Namespace SAPConsBase
             Return m_Store.Elements("Data").Where(Function(d) CStr(d.Attribute("aspect")) = aAspectId).Elements("R")
         End Function
 
-        Public Function CheckUser(aUser As String, aPassword As String) As Boolean
-            Return m_Data.Elements("User").Any(Function(u) String.Equals(CStr(u.Attribute("name")), aUser, StringComparison.OrdinalIgnoreCase) AndAlso CStr(u.Attribute("password")) = aPassword)
+        Public Function CheckUser(aUser As String, aPassword As String, Optional aReplay As Boolean = False) As Boolean
+            Return m_Data.Elements("User").Any(Function(u) String.Equals(CStr(u.Attribute("name")), aUser, StringComparison.OrdinalIgnoreCase) AndAlso (aReplay OrElse CStr(u.Attribute("password")) = aPassword))
         End Function
 
         Public Function ProgramText(aTextId As String) As String
