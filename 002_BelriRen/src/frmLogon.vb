@@ -57,6 +57,8 @@ Friend Class frmLogon
         btNewAccess.ToolTipText = R3Text("LO2")
         btEdit.ToolTipText = R3Text("EDT")
         btDelete.ToolTipText = R3Text("DEL")
+        ' Mono leaves the strip laid out for the designer's texts until told.
+        ToolStripButtons.PerformLayout()
 
         btClose.Text = R3Text("CLS")
         ToolTipLogon.SetToolTip(Me.btClose, R3Text("CLW"))
