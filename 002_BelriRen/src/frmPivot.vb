@@ -1357,13 +1357,24 @@ Friend Class frmPivot
 
         Dim cotnrol As DataGridViewComboBoxEditingControl = TryCast(e.Control, DataGridViewComboBoxEditingControl)
 
-        If cotnrol IsNot Nothing AndAlso cotnrol.EditingControlDataGridView.CurrentCell.ColumnIndex = ColumnUsageType.Index Then
+        If cotnrol IsNot Nothing Then
+            ' Mono selects no value of the cell in the editing control.
+            cotnrol.SelectedValue = gridChar.CurrentCell.Value
             ' The grid reuses one combo editing control for every cell. Removing the handler first
             ' keeps it from being attached more than once.
             RemoveHandler cotnrol.SelectionChangeCommitted, AddressOf comboBox_SelectionChangeCommitted
             AddHandler cotnrol.SelectionChangeCommitted, AddressOf comboBox_SelectionChangeCommitted
         End If
 
+    End Sub
+
+    Private Sub gridChar_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles gridChar.DataError
+        ' Mono parses the text that a combo box cell shows instead of the value behind it. The value
+        ' chosen in the editing control is stored instead, and the edit ends.
+        Dim lCombo As ComboBox = TryCast(gridChar.EditingControl, ComboBox)
+        If lCombo Is Nothing Then Exit Sub
+        gridChar.CurrentCell.Value = lCombo.SelectedValue
+        gridChar.CancelEdit()
     End Sub
 
     Private Function GetCharValues(aCharacteristic As CPivotChar) As IList(Of CValue)
@@ -1439,7 +1450,8 @@ Friend Class frmPivot
     Private Sub comboBox_SelectionChangeCommitted(sender As Object, e As EventArgs)
         Dim cont As DataGridViewComboBoxEditingControl = TryCast(sender, DataGridViewComboBoxEditingControl)
 
-        If cont IsNot Nothing AndAlso cont.EditingControlDataGridView.CurrentCell.ColumnIndex = ColumnUsageType.Index Then
+        ' Mono hands the editing control its grid only after EditingControlShowing, so the grid itself is asked.
+        If cont IsNot Nothing AndAlso gridChar.CurrentCell.ColumnIndex = ColumnUsageType.Index Then
             Try
 
                 Dim lNewValue As UsageType = CType(cont.SelectedValue, UsageType)
@@ -1460,6 +1472,8 @@ Friend Class frmPivot
                 gridChar.CancelEdit()
             End Try
         End If
+        ' The choice ends the edit; under Mono through gridChar_DataError.
+        gridChar.EndEdit()
     End Sub
 
     Private Sub gridChar_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles gridChar.CellClick

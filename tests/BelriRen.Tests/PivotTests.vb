@@ -39,6 +39,15 @@ Public Class PivotTests
         Raise(lChars, "OnCellClick", New DataGridViewCellEventArgs(lChars.Columns("ColumnButton").Index, lRow.Index))
     End Sub
 
+    ''' <summary>Clicks a characteristic's cell of a combo box column (Usage, Position) and picks item aIndex of its drop-down.</summary>
+    Private Shared Sub PickItem(aForm As BelriRen.frmPivot, aCharDesc As String, aColumn As String, aIndex As Integer)
+        Dim lChars As DataGridView = Workbench.Find(Of DataGridView)(aForm, "gridChar")
+        lChars.CurrentCell = lChars.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells("ColumnCharDesc").Value) = aCharDesc).Cells(aColumn)
+        Dim lCombo As ComboBox = CType(lChars.EditingControl, ComboBox)
+        lCombo.SelectedIndex = aIndex
+        Raise(lCombo, "OnSelectionChangeCommitted", EventArgs.Empty)
+    End Sub
+
     Private Shared Sub Raise(aControl As Control, aMethod As String, aArgs As EventArgs)
         aControl.GetType().GetMethod(aMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {aArgs.GetType()}, Nothing).Invoke(aControl, {aArgs})
     End Sub
@@ -91,6 +100,28 @@ Public Class PivotTests
             Assert.Equal({"VERSION", "CUSTOMER", "KEYFIG"}, lDef.PivotChars.Select(Function(c) c.CharId).ToArray())
             Assert.Equal({"C100", "C200"}, lDef.PivotChars(1).PivotTableValues.Select(Function(v) v.ValueID).ToArray())
             Assert.True(w.Ribbon.btnRefreshPivot.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J32_UsageAndPositionChosenInTheGridShapeThePivot()
+        Using w As New Workbench()
+            w.LogonDemo()
+            Dim lForm As BelriRen.frmPivot = OpenNewPivot(w, "B2", "CS")
+            PickItem(lForm, "Cost centre", "ColumnUsageType", 1)
+            PickItem(lForm, "Key figure", "ColumnPosition", 1)
+            PickValues(w, lForm, "Version", 2)
+            PickValues(w, lForm, "Controlling area", 2)
+            PickValues(w, lForm, "Cost centre", 2)
+            PickValues(w, lForm, "Cost element", 1)
+            PickValues(w, lForm, "Key figure", 1)
+            Finish(lForm, "OVERHEAD")
+            Assert.Empty(w.Unanswered)
+            ' Set OVERHEAD (4711, 4712) x 3 cost elements x 2 key figures, the key figures as columns.
+            Assert.Contains("GetData CS lines=12", SAPConsBase.CSapSystem.Current.Calls)
+            Assert.Equal("Version|Controlling area|Cost centre|Cost element|AMOUNT - Amount in company currency|QUANTITY - Quantity in base unit|Grand Total", Text(w, 8, 2, 8))
+            Assert.Equal("000 - |1000 - |4712 - IT services Europe|430000 - Salaries and wages|9400||9400", Text(w, 12, 2, 8))
+            Assert.Equal("Grand Total||||37580.75|4.5|37585.25", Text(w, 13, 2, 8))
         End Using
     End Sub
 
