@@ -136,14 +136,17 @@ Friend Class frmDependencies
         If combobox IsNot Nothing Then
             Try
                 If TypeOf combobox.SelectedValue Is String Then
-                    ' The column has no list of its own, so each chosen key is added to its Items.
-                    ' Otherwise the cell value is rejected when it is formatted.
-                    If Not gridcolCharValue.Items.Contains(CType(combobox.SelectedValue, String)) Then
-                        gridcolCharValue.Items.Add(CType(combobox.SelectedValue, String))
+                    ' The column has no list of its own, so each chosen key is added to the cell's Items.
+                    ' Otherwise the cell value is rejected when it is formatted. Not to the column's:
+                    ' Mono refills the open editing control from those, and the choice is lost.
+                    Dim lItems As DataGridViewComboBoxCell.ObjectCollection = CType(gridDependencies.CurrentCell, DataGridViewComboBoxCell).Items
+                    If Not lItems.Contains(CType(combobox.SelectedValue, String)) Then
+                        lItems.Add(CType(combobox.SelectedValue, String))
                     End If
 
                     ' Must be set before EndEdit below, because EndEdit runs CellParsing, which
-                    ' reads this field.
+                    ' reads this field. (Mono runs no CellParsing and stores the shown text, which
+                    ' is the key: the values are listed with technical texts.)
                     m_LastSelectedValue = CType(combobox.SelectedValue, String)
 
                     ' Commits the cell into compound.Value so that the check below sees the new

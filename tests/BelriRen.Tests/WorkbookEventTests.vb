@@ -272,6 +272,33 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
+    Public Sub J50_AssigningACharacteristicThatDependsOnAnotherAsksForItsValue()
+        Using w As New Workbench()
+            Dim lHeader As BelriRen.CMatrixHeader = w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "000"}, {"COAREA", "1000"}, {"KEYFIG", "AMOUNT"}, {"COSTCENTER", "4712"}, {"ACCOUNT", "430000"}})
+            w.Sheet.Range("B6").Value = "4711"
+            Dim lOkEnabled As Boolean
+            w.Answer("frmDependencies", Sub(f)
+                                            Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridDependencies")
+                                            lGrid.CurrentCell = lGrid.Rows(0).Cells("gridcolCharValue")
+                                            Dim lCombo As ComboBox = CType(lGrid.EditingControl, ComboBox)
+                                            lCombo.SelectedValue = "1000"
+                                            Workbench.Raise(lCombo, "OnSelectionChangeCommitted")
+                                            lOkEnabled = Workbench.Find(Of Button)(f, "btOK").Enabled
+                                            Workbench.Press(f, "btOK")
+                                            f.Close()
+                                        End Sub)
+            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
+            MenuButton(RightClick(w, "B6"), "@COSTCENTER").Execute()
+            Assert.Empty(w.Unanswered)
+            Assert.True(lOkEnabled)
+            Dim lCell As BelriRen.CSapCellFormula = BelriRen.CSapCellFormula.ParseFormula(CStr(w.Sheet.Range("B6").Formula))
+            Assert.Equal({"COSTCENTER", "4711", "1000", "COAREA"}, {lCell.CharId, lCell.ValueId, lCell.CompoundChar, lCell.CompCharId})
+            Dim lName As String = New BelriRen.CSapRangeName("COSTCENTER", w.Sheet.CodeName, lHeader.MatrixName).BuildName()
+            Assert.Equal("$B$6", CStr(w.Workbook.GetAppRange(lName).Address))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub J42_J43_AJobDefinedInTheManagerRunsForEachValue()
         Using w As New Workbench()
             w.Sheet.Range("F1").Value = "000"
