@@ -157,16 +157,13 @@ Namespace SAPConsBase.Configuration
 
     Public Class TxtBackup
         ''' <summary>The default texts of the section, shipped with the library: the program texts of the data set, read once.</summary>
-        Private Shared ReadOnly m_DefaultTexts As New Lazy(Of Dictionary(Of String, String))(
-            Function() XElement.Load(CSapSystem.DefaultDataSetFile).Elements("Text").ToDictionary(Function(t) CStr(t.Attribute("id")), Function(t) t.Value))
+        Private Shared ReadOnly m_DefaultTexts As New Lazy(Of XElement)(Function() XElement.Load(CSapSystem.DefaultDataSetFile))
 
         ''' <summary>The text saved for aTextId in the text section (loaded when Nothing), else its default text, else aTextId &amp; ": TEXT_NOT_FOUND".</summary>
         Public Shared Function TextBackup(aTextId As String, aSection As CTextConfigSection) As String
             Dim mSection As CTextConfigSection = If(aSection, CSettings.LoadTextSettings())
             Dim mText As CTextElement = mSection.Texts.Find(Function(t) t.Id = aTextId)
-            Dim mDefault As String = Nothing
-            If mText Is Nothing AndAlso m_DefaultTexts.Value.TryGetValue(aTextId, mDefault) Then Return mDefault
-            Return If(mText Is Nothing, aTextId & ": TEXT_NOT_FOUND", mText.Text)
+            Return If(mText Is Nothing, CSapSystem.ProgramText(m_DefaultTexts.Value, aTextId), mText.Text)
         End Function
     End Class
 End Namespace

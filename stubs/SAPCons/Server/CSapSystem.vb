@@ -51,7 +51,12 @@ Namespace SAPConsBase
         End Function
 
         Public Function ProgramText(aTextId As String) As String
-            Dim mText As XElement = m_Data.Elements("Text").FirstOrDefault(Function(t) CStr(t.Attribute("id")) = aTextId)
+            Return ProgramText(m_Data, aTextId)
+        End Function
+
+        ''' <summary>The program text aTextId of a data set, else aTextId &amp; ": TEXT_NOT_FOUND".</summary>
+        Friend Shared Function ProgramText(aData As XElement, aTextId As String) As String
+            Dim mText As XElement = aData.Elements("Text").FirstOrDefault(Function(t) CStr(t.Attribute("id")) = aTextId)
             Return If(mText Is Nothing, aTextId & NotFound, mText.Value)
         End Function
 
