@@ -329,6 +329,7 @@ Partial Friend Class CMatrixHeaderCollection
 				If m_Log.IsErrorEnabled Then
 					m_Log.Error(current.MatrixName & ": " & R3Text("ST4", Nothing), ex)
 				End If
+				headerMessage.MessageType = MessageType.Warning
 				headerMessage.Messages.Add(New CMessage() With {
 						.MessageText = R3Text("ST4", Nothing),
 						.MessageType = MessageType.Warning

@@ -19,6 +19,8 @@ Public NotInheritable Class HostLoader
         Dim lMacros As CMacroModule = If(aMacros, New CMacroModule())
         lApplication.MacroModule = lMacros
         Dim lWorkbook As Excel.Workbook = If(String.IsNullOrEmpty(aFile), lApplication.Workbooks.Add(), lApplication.Workbooks.Open(aFile))
+        ' The customization's document holds the list of the key cells' F4 validation beside the macro SAPF4Help.
+        If String.IsNullOrEmpty(aFile) Then lWorkbook.Names.Add("SAPFuncF4Help", "=SAPF4Help()", True)
         Dim lRuntime As HostItemRuntime = HostItemRuntime.Start(Assembly.Load(CustomizationAssembly), lWorkbook)
         lMacros.AutomationObject = lRuntime.AutomationObject
         lWorkbook.RaiseActivate()

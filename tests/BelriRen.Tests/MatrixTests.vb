@@ -198,6 +198,7 @@ Public Class MatrixTests
     Public Sub CheckAddsTheF4NameOnceAndThenShowsOk()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
+            w.Session.Workbook.Names.Item("SAPFuncF4Help").Delete()
             Dim lTrees As New List(Of String)
             For i As Integer = 1 To 2
                 w.Answer("frmCheckData", Sub(f)

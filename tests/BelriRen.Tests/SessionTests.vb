@@ -163,4 +163,22 @@ Public Class SessionTests
             Assert.Equal(4, w.Workbook.MatrixHeaders.GetMatrixHeaders(False).Single().Characteristics.Count)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub J56_LogonToASystemWithoutTheMatrixsAspectLogsItAsDeactivated()
+        Using w As New Workbench()
+            w.Workbook.MatrixHeaders.NewMatrix(BelriRen.WorksheetExtensions.GetCodeName(w.Sheet), "M1", "CSX01")
+            Dim lData As XElement = XElement.Load(SAPConsBase.CSapSystem.DefaultDataSetFile)
+            lData.Elements("Aspect").Single(Function(a) CStr(a.Attribute("id")) = "CSX01").Remove()
+            Dim lDataSet As String = IO.Path.Combine(Environment.CurrentDirectory, "NoCSX01.xml")
+            lData.Save(lDataSet)
+            ' A box instead of the log is the fault; it is closed so that the test ends.
+            w.Answer("MessageBoxForm", Sub(m) Workbench.Press(m, "OK"))
+            w.Session.RunMacro("Logon", "MS Access", "PLANNER", "plan2024", lDataSet, "", "", "", "", "", "")
+            Dim lTree As TreeView = Workbench.Find(Of TreeView)(w.OpenForm("frmMessageLog"), "lstTxtError")
+            Assert.Equal("M1", lTree.Nodes(0).Text)
+            Assert.Equal("The definition of the aspect could not be read; the matrix has been deactivated.", lTree.Nodes(0).Nodes(0).Text)
+            Assert.Single(w.Unanswered)
+        End Using
+    End Sub
 End Class

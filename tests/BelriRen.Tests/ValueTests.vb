@@ -185,7 +185,6 @@ Public Class ValueTests
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
             WriteCostCentres(w, lHeader, "B5", "4711", "4712")
-            w.Workbook.Names.Add("SAPFuncF4Help", "=SAPF4Help()", True)
             w.Sheet.Range("B6").Select()
             Choose(w, {"4713"})
             Dim lList As String() = ExcelHost.CMainForm.DropDownValues(w.Sheet.Range("B6"))
