@@ -35,7 +35,7 @@ Public Class ValueTests
     End Sub
 
     ''' <summary>Answers frmValue: selects the rows of these value ids, runs aSetup, presses OK.</summary>
-    Private Shared Sub Choose(w As Workbench, aValueIds As String(), Optional aSetup As Action(Of Form) = Nothing)
+    Friend Shared Sub Choose(w As Workbench, aValueIds As String(), Optional aSetup As Action(Of Form) = Nothing)
         w.Answer("frmValue", Sub(f)
                                  Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridData")
                                  lGrid.ClearSelection()
@@ -65,9 +65,9 @@ Public Class ValueTests
         BelriRen.CSapRange.CreateRange("'" & w.Sheet.Name & "'!" & w.Sheet.Range(w.Sheet.Range(aCell), w.Sheet.Range(aCell).Offset(aValueIds.Length - 1, 0)).Address(), "COSTCENTER", aHeader, aSilence:=True)
     End Sub
 
-    Private Shared Sub InsertSet(w As Workbench, aSetId As String)
+    Private Shared Sub InsertSet(w As Workbench, aSetId As String, Optional aSetup As Action(Of Form) = Nothing)
         w.Sheet.Range("B5").Select()
-        Choose(w, {aSetId})
+        Choose(w, {aSetId}, aSetup)
         w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
         Click(w.Ribbon.mnuSets, "COSTCENTER")
     End Sub
@@ -253,10 +253,7 @@ Public Class ValueTests
     Public Sub J29_RefreshKeepsTwoMembersShownWithIdDownTheColumn()
         Using w As New Workbench()
             StartWithMatrix(w)
-            w.Sheet.Range("B5").Select()
-            Choose(w, {"FRONT"}, Sub(f) Workbench.Find(Of CheckBox)(f, "chkShowID").Checked = True)
-            w.Answer("Characteristic range", Sub(f) Workbench.Press(f, "Yes"))
-            Click(w.Ribbon.mnuSets, "COSTCENTER")
+            InsertSet(w, "FRONT", Sub(f) Workbench.Find(Of CheckBox)(f, "chkShowID").Checked = True)
             w.Answer("frmStructures", Sub(f)
                                           Workbench.Press(f, "tsbRefresh")
                                           Workbench.Press(f, "btnCancel")

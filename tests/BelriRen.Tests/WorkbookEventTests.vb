@@ -459,12 +459,7 @@ Public Class WorkbookEventTests
     Public Sub J48_F4FromTheMenuReplacesTheCellsValue()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
-            w.Answer("frmValue", Sub(f)
-                                     Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridData")
-                                     lGrid.ClearSelection()
-                                     lGrid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CType(r.DataBoundItem, SAPConsBase.CValue).ValueId = "4713").Selected = True
-                                     Workbench.Press(f, "cmdOK")
-                                 End Sub)
+            ValueTests.Choose(w, {"4713"})
             MenuButton(RightClick(w, "B3"), "MatrixCell@", BelriRen.Declaration.R3Text("SNL")).Execute()
             For i As Integer = 1 To 30
                 Workbench.Pump()
