@@ -65,8 +65,10 @@ Class CColorPickerCell
             End If
             graphics.FillRectangle(br, aColorBoxRect)
             graphics.DrawRectangle(Pens.Black, aColorBoxRect)
-            Dim clr As Color = DirectCast(value, Color)
-            graphics.DrawString(clr.Name.ToString, cellStyle.Font, Brushes.Black, aTextBoxRect)
+            If TypeOf value Is Color Then
+                Dim clr As Color = DirectCast(value, Color)
+                graphics.DrawString(clr.Name.ToString, cellStyle.Font, Brushes.Black, aTextBoxRect)
+            End If
             br.Dispose()
         End If
 
