@@ -15,7 +15,7 @@ Class CColorPickerColumn
         End Get
         Set(ByVal value As DataGridViewCell)
             ' Ensure that the cell used for the template is a CColorPickerCell. 
-            If value IsNot Nothing AndAlso Not value.[GetType]().IsAssignableFrom(GetType(CColorPickerCell)) Then
+            If value IsNot Nothing AndAlso Not GetType(CColorPickerCell).IsAssignableFrom(value.[GetType]()) Then
                 Throw New InvalidCastException("Must be a CColorPicker")
             End If
             MyBase.CellTemplate = value
