@@ -29,7 +29,7 @@ Public Class CColorPickerControl
 
     Public Property EditingControlFormattedValue() As Object Implements IDataGridViewEditingControl.EditingControlFormattedValue
         Get
-            Return Me
+            Return Color.Name
         End Get
         Set(ByVal Value As Object)
             Color = Color.Pink
