@@ -104,6 +104,10 @@ Friend Class CDatabaseUtils
         Try
             CreateOrOpenDatabaseADO.Execute(sql.ToString())
         Catch ex As Exception
+            Try
+                CreateOrOpenDatabaseADO.Close()
+            Catch
+            End Try
             Throw New CSapWorkbookException("Cannot create table 'SAPPivot' in the temporary database for pivot data:" & Environment.NewLine & sql.ToString(), ex, MessageBoxIcon.Error)
         End Try
 
