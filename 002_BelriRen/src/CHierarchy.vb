@@ -249,6 +249,8 @@ Friend Class CHierarchy
                                             l_found = True
                                         End If
                                         l_groups.Add(l_hierLevel)
+                                    Else
+                                        l_groups.Add(-1)
                                     End If
                                 Next
                                 If l_found Then
@@ -276,6 +278,8 @@ Friend Class CHierarchy
                             End If
 
                             l_groups.Add(l_hierLevel)
+                        Else
+                            l_groups.Add(-1)
                         End If
                     Next
                 End If
@@ -330,6 +334,8 @@ Friend Class CHierarchy
                         End If
 
                         l_groups.Add(l_hierLevel)
+                    Else
+                        l_groups.Add(-1)
                     End If
                 Next
 

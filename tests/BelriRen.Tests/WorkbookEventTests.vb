@@ -452,6 +452,11 @@ Public Class WorkbookEventTests
             Assert.Equal("=SUM(R[1]C,R[4]C)", CStr(w.Sheet.Range("C3").FormulaR1C1))
             Assert.Equal("=SUM(R[1]C,R[2]C)", CStr(w.Sheet.Range("C4").FormulaR1C1))
             Assert.DoesNotContain("SUM", CStr(w.Sheet.Range("C5").Formula))
+            ' A row without a hierarchy formula keeps its place: the rows below it stay children.
+            w.Sheet.Range("B5").Value = "4711"
+            MenuButton(RightClick(w, "B3:B7"), "Hierarchy@", BelriRen.Declaration.R3Text("M23")).Execute()
+            Assert.Equal("=SUM(R[1]C,R[4]C)", CStr(w.Sheet.Range("C3").FormulaR1C1))
+            Assert.Equal("=SUM(R[2]C)", CStr(w.Sheet.Range("C4").FormulaR1C1))
         End Using
     End Sub
 
