@@ -100,6 +100,7 @@ Friend Class CJob
 
         aJob.UsageType = UsageType
         aJob.Operation = Operation
+        aJob.IsCell = IsCell
 
         aJob.Macro = Macro
         aJob.Target = Target
