@@ -86,7 +86,7 @@ Friend Class CJobScheduler
     Public Sub ScheduleOperationGetWKB(Optional ByVal aSilent As Boolean = False)
         Try
             m_Log.Debug("ScheduleOperationGetWKB - BEGIN")
-            If m_SchedulerList.Any(Function(p) p.Operation = Operation.GetWKB) Then
+            If m_SchedulerList.Any(Function(p) p.Operation = Operation.GetWKB OrElse p.Operation = Operation.GetWKB_Silent) Then
                 m_Log.Debug("SheduleOperation, current GetWKB item is already scheduled, CANCEL.")
                 Return
             End If
@@ -103,7 +103,7 @@ Friend Class CJobScheduler
     Public Sub ScheduleOperationGetWKS(aSheetCodeName As String, Optional ByVal aSilent As Boolean = False)
         Try
             m_Log.Debug("ScheduleOperationGetWKS, Sheet = " & aSheetCodeName & "  - BEGIN")
-            If m_SchedulerList.Any(Function(p) p.Operation = Operation.GetWKS AndAlso
+            If m_SchedulerList.Any(Function(p) (p.Operation = Operation.GetWKS OrElse p.Operation = Operation.GetWKS_Silent) AndAlso
                                      String.Compare(p.SheetCodeName, aSheetCodeName, StringComparison.InvariantCulture) = 0) Then
                 m_Log.Debug("SheduleOperation, current GetWKS item is already scheduled, CANCEL.")
                 Return

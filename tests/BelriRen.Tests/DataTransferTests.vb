@@ -249,8 +249,11 @@ Public Class DataTransferTests
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
             w.Session.RunMacro("DownloadDataWKB", True, True)
+            w.Session.RunMacro("DownloadDataWKB", True, True)
             Assert.Equal(0, SapCalls("GetData"))
             WaitForGetData(1)
+            ' The second silent request found the first one queued and was dropped.
+            Assert.Equal(1, SapCalls("GetData"))
             Assert.Equal(Expected("4711", "001"), CellValue(w, 3, 2))
         End Using
     End Sub
