@@ -122,6 +122,7 @@ Friend Class CLineLayoutCollection
             Throw New ArgumentNullException("aLineLayoutCollectionXml", "Parameter aLineLayoutCollectionXml is nothing.")
         End If
         aLineLayoutCollectionXml.RowLayouts.Clear()
+        aLineLayoutCollectionXml.ColumnLayouts.Clear()
         For Each Entry As KeyValuePair(Of String, Double()) In m_RowLayouts
             Dim LineLayoutEntryXml As New CLineLayoutEntryXml()
             LineLayoutEntryXml.SheetName = Entry.Key
