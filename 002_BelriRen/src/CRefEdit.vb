@@ -16,6 +16,7 @@ Public Class CRefEdit
         Public Anchor As AnchorStyles 'control anchor
         Public Sheet As Worksheet
         Public CanUseSheetAddress As Boolean
+        Public ControlVisibility As New Dictionary(Of Control, Boolean) ' visibility before shrink
     End Class
 
     Private ReadOnly m_State As RefEditState = New RefEditState()
@@ -172,9 +173,16 @@ Public Class CRefEdit
         End If
         For Each parentControl As Control In parentForm.Controls
             ' Every top-level control except the one holding this field is hidden on shrink and
-            ' shown on expand; matching is by Name.
+            ' given back its earlier visibility on expand; matching is by Name.
             If parentControl.Name <> Parent.Name Then
-                parentControl.Visible = m_State.IsParentMinimized
+                If m_State.IsParentMinimized Then
+                    Dim wasVisible As Boolean
+                    If Not m_State.ControlVisibility.TryGetValue(parentControl, wasVisible) Then wasVisible = True
+                    parentControl.Visible = wasVisible
+                Else
+                    m_State.ControlVisibility(parentControl) = parentControl.Visible
+                    parentControl.Visible = False
+                End If
             End If
 
         Next parentControl
