@@ -25,7 +25,7 @@ Friend Class CSapCellFormula
     ''' Matches the reference form, where the second argument is unquoted text of any kind. A quoted
     ''' value also satisfies this pattern, so callers must try m_sapCellValue first.
     ''' </summary>
-    Private Shared ReadOnly m_sapCellReference As Regex = New Regex("^=SAPCell\(""(?<charid>[/\w]*)"",(?<reference>(.*)),(?<hierLevel>\d+),""(?<hierId>[^""]*)"",""(?<parentId>[^""]*)"",""(?<charNodeId>[/\w]*)"",""(?<compoundChar>[/\w]*[@[/\w]*]*)"",(?<objectId>[/\d]+),(?<lazyCompound>-?[\d]+),""(?<compCharId>[/\w]*[@[/\w]*]*)"",(?<indent>[\d]+),(?<isSet>True|False),(?<isNode>True|False),(?<isText>\d+)\)$", RegexOptions.Compiled Or RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
+    Private Shared ReadOnly m_sapCellReference As Regex = New Regex("^=SAPCell\(""(?<charid>[/\w]*)"",(?<reference>(.*)),(?<hierLevel>\d+),""(?<hierId>[^""]*)"",""(?<parentId>[^""]*)"",""(?<charNodeId>[/\w]*)"",""(?<compoundChar>[/\w ]*[@[/\w ]*]*)"",(?<objectId>[/\d]+),(?<lazyCompound>-?[\d]+),""(?<compCharId>[/\w]*[@[/\w]*]*)"",(?<indent>[\d]+),(?<isSet>True|False),(?<isNode>True|False),(?<isText>\d+)\)$", RegexOptions.Compiled Or RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
     Private Shared ReadOnly m_Log As ILog = CLogManager.GetLogger(GetType(CSapCellFormula))
 
     Public CharId As String = String.Empty
