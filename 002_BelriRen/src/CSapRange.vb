@@ -121,9 +121,9 @@ Friend Class CSapRange
                     End If
                   Next
 
-                  For Cell_Loop_Var As Integer = mOldBotCellRow - mOldTopCellRow + 1 To 1 Step -1
+                  For Cell_Loop_Var As Integer = rawformulas.GetUpperBound(0) To 1 Step -1
                     If CSapCellFormula.IsValidFormula(rawformulas(Cell_Loop_Var, 1).ToString) Then
-                      mOldBotCellRow = mOldTopCellRow + Cell_Loop_Var - 1
+                      mOldBotCellRow = mOldBotCellRow - rawformulas.GetUpperBound(0) + Cell_Loop_Var
                       Exit For
                     End If
                   Next
@@ -136,9 +136,9 @@ Friend Class CSapRange
                     End If
                   Next
 
-                  For Cell_Loop_Var As Integer = mOldBotCellCol - mOldTopCellCol + 1 To 1 Step -1
+                  For Cell_Loop_Var As Integer = rawformulas.GetUpperBound(1) To 1 Step -1
                     If CSapCellFormula.IsValidFormula(rawformulas(1, Cell_Loop_Var).ToString) Then
-                      mOldBotCellCol = mOldTopCellCol + Cell_Loop_Var - 1
+                      mOldBotCellCol = mOldBotCellCol - rawformulas.GetUpperBound(1) + Cell_Loop_Var
                       Exit For
                     End If
                   Next
@@ -898,6 +898,8 @@ Friend Class CSapRange
                   mFormula.LazyCompound = mLazyFlag
 
               End Select
+
+              mCell.Formula = mFormula.BuildFormula()
 
             End If
           Next
