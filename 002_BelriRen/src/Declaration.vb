@@ -54,7 +54,7 @@ Module Declaration
         For Each lReturn In aTextIds
             'default value to verify if text is found in sap table
             lTextFound = lReturn + ": TEXT_NOT_FOUND"
-            lSapText = String.Empty
+            lSapText = lTextFound
 
             If (Globals.ThisWorkbook.IsConnected) Then
                 lSapText = Globals.ThisWorkbook.SAPConnection.GetProgramText(lReturn)
@@ -208,8 +208,8 @@ Module Declaration
                 aTextID = Convert.ToChar(lCharTextID1) & Convert.ToChar(lCharTextID2) & Convert.ToChar(lCharTextID3)
                 lSapText = R3Text(aTextID)
 
-                If (String.Compare(lSapText, aTextID + ": TEXT_NOT_FOUND", StringComparison.InvariantCulture) = 0) Then
-                    lStreamWriter.Write(lSapText)
+                If (String.Compare(lSapText, aTextID + ": TEXT_NOT_FOUND", StringComparison.InvariantCulture) <> 0) Then
+                    lStreamWriter.WriteLine(lSapText)
                 End If
             Loop While (Not inc(lCharTextID3) OrElse Not inc(lCharTextID2) OrElse Not inc(lCharTextID1))
             lStreamWriter.Flush()
@@ -222,7 +222,7 @@ Module Declaration
         If aChar = Convert.ToInt32("9"c) Then
             aChar = Convert.ToInt32("A"c)
         ElseIf aChar = Convert.ToInt32("Z"c) Then
-            aChar = Convert.ToInt32("A"c)
+            aChar = Convert.ToInt32("0"c)
             lNewLetter = True
         Else
             aChar += 1
