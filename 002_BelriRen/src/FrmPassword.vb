@@ -30,8 +30,7 @@ Partial Friend Class frmPassword
         ' Utils.FocusParent when the form closes.
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
 
-        Dim imgSAPMagenta As New System.Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("security"))
-        Me.Icon = System.Drawing.Icon.FromHandle(imgSAPMagenta.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("security"))
 
         cmdOk.Text = R3Text("OKY", Nothing)
         ToolTip1.SetToolTip(cmdOk, R3Text("900", Nothing))

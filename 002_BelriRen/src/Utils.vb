@@ -54,6 +54,25 @@ Friend Module Utils
         End If
     End Sub
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
+    ''' <summary>
+    ''' A dialog's icon drawn from aImage. The icon is a copy that owns its data, so the bitmap and
+    ''' the icon handle made from it are released here; DestroyIcon is a Windows call.
+    ''' </summary>
+    Friend Function ToIcon(ByVal aImage As Image) As Icon
+        Using lBitmap As New Bitmap(aImage)
+            Dim lHIcon As IntPtr = lBitmap.GetHicon()
+            Try
+                Using lIcon As Icon = Icon.FromHandle(lHIcon)
+                    Return CType(lIcon.Clone(), Icon)
+                End Using
+            Finally
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(lHIcon)
+            End Try
+        End Using
+    End Function
+
     ''' <summary>
     ''' Applies the fonts and the zoom saved in the options.
     ''' </summary>
