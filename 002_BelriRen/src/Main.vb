@@ -612,6 +612,7 @@ Friend Class Main
                 End If
             End If
             If aCallNo = 0 Then
+                movxTxtTmp.Length = 0
                 movxTxtTmp.Append(Declaration.R3Text("EXC") + " " + CStr(Date.Now))
                 Declaration.MakeGoodSheetname(movxTxtTmp)
             End If
@@ -772,110 +773,117 @@ Friend Class Main
         ' Single throws unless the header lists aCharId exactly once, compared case
         ' sensitively.
         Dim mLazyCompound As SAPConsBase.LazyCompoundType = (From p As CCharacteristic In aMatrixHeader.Characteristics Where (String.Compare(p.CharId, aCharId, StringComparison.InvariantCulture) = 0)).Single().LazyCompound
-        If (mDependencies.Count > 0) Then
-            Dim mDependencyValues As New List(Of SAPConsBase.CCharIdValueId)(mDependencies.Count)
-            Dim mDependencyRanges As New List(Of Excel.Range)(mDependencies.Count)
-            Dim aRangeName As New CSapRangeName
-            ' mDependencyRanges and mDependencyValues are parallel lists: entry i of both
-            ' belongs to the i-th dependency.
-            For Each aChar As String In mDependencies
-                aRangeName.CharId = aChar
-                aRangeName.SheetCodeName = aMatrixHeader.SheetCodeName
-                aRangeName.MatrixName = aMatrixHeader.MatrixName
-                Dim mRangeName As String = aRangeName.BuildName()
-                Dim mDepInfo As New SAPConsBase.CCharIdValueId()
-                mDepInfo.CharId = aChar
-                Dim mRange As Range = Nothing
-                ' A named single cell gives one fixed value for all cells. A named range of
-                ' the same size as aRange is read cell by cell below. A range of any other
-                ' size is ignored and its value is left empty.
-                If (GLOBALS.ThisWorkbook.IsRangeReferenced(mRangeName)) Then
-                    mRange = GLOBALS.ThisWorkbook.GetAppRange(mRangeName)
-                    If mRange.Columns.Count = 1 AndAlso mRange.Rows.Count = 1 Then
-                        mDepInfo.ValueId = CStr(mRange.Value)
-                        mRange = Nothing
-                    ElseIf ((aRange.Columns.Count <> mRange.Columns.Count) OrElse (aRange.Rows.Count <> mRange.Rows.Count)) Then
-                        mRange = Nothing
-                    End If
-                End If
-                mDependencyRanges.Add(mRange)
-                mDependencyValues.Add(mDepInfo)
-            Next
-
-            GLOBALS.ThisWorkbook.FreezeExcel(False)
-            ' Empty cells keep their content and get no formula.
-            For Each aCell As Excel.Range In aRange.Cells
-                If Not String.IsNullOrEmpty(CStr(aCell.Value)) Then
-                    ' value is entered, so check for formula. 
-                    ' when the cell contains the SapCellFormula, Excel  maybe displays automatically "#NAME?" due to the circular dependency. Circular dependency occures only, when the whole matrix is updated.
-                    ' But should we insert the AssignRange result into the cell. We do not know, what were the options for the Lazy compound or the reference was inserted...
-                    If Not String.IsNullOrEmpty(CStr(aCell.Formula)) AndAlso CSapCellFormula.IsValidFormula(CStr(aCell.Value)) Then
-                        Dim mCellFormula As CSapCellFormula = CSapCellFormula.ParseFormula(CStr(aCell.Formula))
-
-                        ' A cell whose SapCell formula already names a characteristic is left
-                        ' untouched.
-                        If (Not String.IsNullOrEmpty(mCellFormula.CharId)) Then
-                            ' the cell already contains the same SapCellFormula as applied by AssignRange. Then we leave it untouched???
-                            Continue For
+        Dim mIsFrozen As Boolean = False
+        Try
+            If (mDependencies.Count > 0) Then
+                Dim mDependencyValues As New List(Of SAPConsBase.CCharIdValueId)(mDependencies.Count)
+                Dim mDependencyRanges As New List(Of Excel.Range)(mDependencies.Count)
+                Dim aRangeName As New CSapRangeName
+                ' mDependencyRanges and mDependencyValues are parallel lists: entry i of both
+                ' belongs to the i-th dependency.
+                For Each aChar As String In mDependencies
+                    aRangeName.CharId = aChar
+                    aRangeName.SheetCodeName = aMatrixHeader.SheetCodeName
+                    aRangeName.MatrixName = aMatrixHeader.MatrixName
+                    Dim mRangeName As String = aRangeName.BuildName()
+                    Dim mDepInfo As New SAPConsBase.CCharIdValueId()
+                    mDepInfo.CharId = aChar
+                    Dim mRange As Range = Nothing
+                    ' A named single cell gives one fixed value for all cells. A named range of
+                    ' the same size as aRange is read cell by cell below. A range of any other
+                    ' size is ignored and its value is left empty.
+                    If (GLOBALS.ThisWorkbook.IsRangeReferenced(mRangeName)) Then
+                        mRange = GLOBALS.ThisWorkbook.GetAppRange(mRangeName)
+                        If mRange.Columns.Count = 1 AndAlso mRange.Rows.Count = 1 Then
+                            mDepInfo.ValueId = CStr(mRange.Value)
+                            mRange = Nothing
+                        ElseIf ((aRange.Columns.Count <> mRange.Columns.Count) OrElse (aRange.Rows.Count <> mRange.Rows.Count)) Then
+                            mRange = Nothing
                         End If
                     End If
+                    mDependencyRanges.Add(mRange)
+                    mDependencyValues.Add(mDepInfo)
+                Next
 
-                    ' A dependency range starting in column 1 is read in the same row as the
-                    ' cell. Any other range is read in its own first row, in the cell's
-                    ' column. Example: for cell D6, a range starting at A4 gives A6 and a
-                    ' range starting at B2 gives D2.
-                    For i As Integer = 0 To (mDependencyValues.Count - 1)
-                        If Not (mDependencyRanges(i) Is Nothing) Then
-                            If (mDependencyRanges(i).Column = 1) Then
-                                mDependencyValues(i).ValueId = GetCellValue(mDependencyRanges(i).Worksheet, aCell.Row, mDependencyRanges(i).Column)
-                            Else
-                                mDependencyValues(i).ValueId = GetCellValue(mDependencyRanges(i).Worksheet, mDependencyRanges(i).Row, aCell.Column)
+                GLOBALS.ThisWorkbook.FreezeExcel(False)
+                mIsFrozen = True
+                ' Empty cells keep their content and get no formula.
+                For Each aCell As Excel.Range In aRange.Cells
+                    If Not String.IsNullOrEmpty(CStr(aCell.Value)) Then
+                        ' value is entered, so check for formula. 
+                        ' when the cell contains the SapCellFormula, Excel  maybe displays automatically "#NAME?" due to the circular dependency. Circular dependency occures only, when the whole matrix is updated.
+                        ' But should we insert the AssignRange result into the cell. We do not know, what were the options for the Lazy compound or the reference was inserted...
+                        If Not String.IsNullOrEmpty(CStr(aCell.Formula)) AndAlso CSapCellFormula.IsValidFormula(CStr(aCell.Formula)) Then
+                            Dim mCellFormula As CSapCellFormula = CSapCellFormula.ParseFormula(CStr(aCell.Formula))
+
+                            ' A cell whose SapCell formula already names a characteristic is left
+                            ' untouched.
+                            If (Not String.IsNullOrEmpty(mCellFormula.CharId)) Then
+                                ' the cell already contains the same SapCellFormula as applied by AssignRange. Then we leave it untouched???
+                                Continue For
                             End If
                         End If
-                    Next
 
-                    ' Values carry over from cell to cell, so a dependency without a range
-                    ' keeps the answer from the first dialog. The dialog opens again only
-                    ' while some value is still empty, and it overwrites all values, including
-                    ' those read from ranges.
-                    For Each mDep As SAPConsBase.CCharIdValueId In mDependencyValues
-                        If (String.IsNullOrEmpty(mDep.ValueId)) Then
-                            Using mDlgDependency As New frmDependencies
-                                mDlgDependency.Initialize(aMatrixHeader, aCharId, mDependencyValues)
-                                mDlgDependency.ShowDialog()
-                                For i As Integer = 0 To (mDependencyValues.Count - 1)
-                                    mDependencyValues(i).ValueId = mDlgDependency.GetDependency(i)
-                                Next
-                                mDlgDependency.Close()
-                            End Using
-                        End If
-                    Next
+                        ' A dependency range starting in column 1 is read in the same row as the
+                        ' cell. Any other range is read in its own first row, in the cell's
+                        ' column. Example: for cell D6, a range starting at A4 gives A6 and a
+                        ' range starting at B2 gives D2.
+                        For i As Integer = 0 To (mDependencyValues.Count - 1)
+                            If Not (mDependencyRanges(i) Is Nothing) Then
+                                If (mDependencyRanges(i).Column = 1) Then
+                                    mDependencyValues(i).ValueId = GetCellValue(mDependencyRanges(i).Worksheet, aCell.Row, mDependencyRanges(i).Column)
+                                Else
+                                    mDependencyValues(i).ValueId = GetCellValue(mDependencyRanges(i).Worksheet, mDependencyRanges(i).Row, aCell.Column)
+                                End If
+                            End If
+                        Next
 
-                    ' The compound key joins values and characteristic ids with "@" in
-                    ' dependency order. For example, values "10" and "X" for ids "A" and "B"
-                    ' give "10@X" and "A@B". Index 0 exists because this branch needs at least
-                    ' one dependency.
-                    Dim mValueId As New StringBuilder(mDependencyValues(0).ValueId)
-                    Dim mCharId As New StringBuilder(mDependencyValues(0).CharId)
-                    For i As Integer = 1 To (mDependencyValues.Count - 1)
-                        mValueId.Append("@")
-                        mValueId.Append(mDependencyValues(i).ValueId)
-                        mCharId.Append("@")
-                        mCharId.Append(mDependencyValues(i).CharId)
-                    Next
-                    Dim mFormula As New CSapCellFormula
-                    mFormula.CharId = aCharId
-                    mFormula.ValueId = CStr(aCell.Value)
-                    mFormula.CompoundChar = mValueId.ToString()
-                    mFormula.LazyCompound = mLazyCompound
-                    mFormula.CompCharId = mCharId.ToString()
-                    aCell.Formula = mFormula.BuildFormula()
-                End If
-            Next
-        End If
-        ' The sheet name is quoted so that names with spaces still form a valid address.
-        CSapRange.CreateRange("'" + aRange.Worksheet.Name + "'!" + aRange.Address(), aCharId, aMatrixHeader, False, False, False, False, False)
-        GLOBALS.ThisWorkbook.UnFreezeExcel()
+                        ' Values carry over from cell to cell, so a dependency without a range
+                        ' keeps the answer from the first dialog. The dialog opens again only
+                        ' while some value is still empty, and it overwrites all values, including
+                        ' those read from ranges.
+                        For Each mDep As SAPConsBase.CCharIdValueId In mDependencyValues
+                            If (String.IsNullOrEmpty(mDep.ValueId)) Then
+                                Using mDlgDependency As New frmDependencies
+                                    mDlgDependency.Initialize(aMatrixHeader, aCharId, mDependencyValues)
+                                    mDlgDependency.ShowDialog()
+                                    For i As Integer = 0 To (mDependencyValues.Count - 1)
+                                        mDependencyValues(i).ValueId = mDlgDependency.GetDependency(i)
+                                    Next
+                                    mDlgDependency.Close()
+                                End Using
+                            End If
+                        Next
+
+                        ' The compound key joins values and characteristic ids with "@" in
+                        ' dependency order. For example, values "10" and "X" for ids "A" and "B"
+                        ' give "10@X" and "A@B". Index 0 exists because this branch needs at least
+                        ' one dependency.
+                        Dim mValueId As New StringBuilder(mDependencyValues(0).ValueId)
+                        Dim mCharId As New StringBuilder(mDependencyValues(0).CharId)
+                        For i As Integer = 1 To (mDependencyValues.Count - 1)
+                            mValueId.Append("@")
+                            mValueId.Append(mDependencyValues(i).ValueId)
+                            mCharId.Append("@")
+                            mCharId.Append(mDependencyValues(i).CharId)
+                        Next
+                        Dim mFormula As New CSapCellFormula
+                        mFormula.CharId = aCharId
+                        mFormula.ValueId = CStr(aCell.Value)
+                        mFormula.CompoundChar = mValueId.ToString()
+                        mFormula.LazyCompound = mLazyCompound
+                        mFormula.CompCharId = mCharId.ToString()
+                        aCell.Formula = mFormula.BuildFormula()
+                    End If
+                Next
+            End If
+            ' The sheet name is quoted so that names with spaces still form a valid address.
+            CSapRange.CreateRange("'" + aRange.Worksheet.Name + "'!" + aRange.Address(), aCharId, aMatrixHeader, False, False, False, False, False)
+        Finally
+            If mIsFrozen Then
+                GLOBALS.ThisWorkbook.UnFreezeExcel()
+            End If
+        End Try
     End Sub
 
     ''' <summary>
@@ -1011,7 +1019,7 @@ Friend Class Main
                 aWksheet.Copy(Before:=mTargetWorkbook.Worksheets(1))
                 Dim aTargetSheet As Worksheet = TryCast(mTargetWorkbook.Worksheets(1), Worksheet)
                 If GLOBALS.ThisWorkbook.HasMyPassword Then
-                    CType(aWksheet, Excel._Worksheet).Unprotect(Declaration.Scramble(GLOBALS.ThisWorkbook.MyPassword))
+                    CType(aTargetSheet, Excel._Worksheet).Unprotect(Declaration.Scramble(GLOBALS.ThisWorkbook.MyPassword))
                 End If
                 Try
                     ' Formulas are replaced by values read from the source sheet at the same
