@@ -411,6 +411,7 @@ Friend Class StructureHelper
 							' With no active matrix, the first assigned matrix is used. This is
 							' Nothing when the structure has no assigned matrix.
 							Dim wMatrixName As String = If(String.IsNullOrEmpty(wStructureObj.ActiveMatrix), wStructureObj.AssignedMatrixes.ElementAtOrDefault(0), wStructureObj.ActiveMatrix)
+							Dim wDirection As DirectionType = DirectionType.None
 
 							For Each lStructChar As String In wStructureObj.StructureCharList.Select(Function(p) p.CharId).ToArray
 								Dim lCheckChar As String = lStructChar
@@ -422,7 +423,6 @@ Friend Class StructureHelper
 								End If
 
 								'*** Check frame dimension
-								Dim wDirection As DirectionType = DirectionType.None
 								' Single throws when the matrix header has no characteristic with
 								' this CharId, or more than one. The outer Catch then ends every
 								' remaining check for this sheet, including the removal of objects
