@@ -57,7 +57,7 @@ Partial Public NotInheritable Class ThisWorkbook
     Friend Function TryGetExcelName(ByVal aNameStr As String) As Excel.Name
         Try
             ' An unknown name gives Nothing instead of an exception.
-            Return Application.Names.Item(aNameStr)
+            Return Names.Item(aNameStr)
         Catch e As Exception
             Return Nothing
         End Try
@@ -66,7 +66,7 @@ Partial Public NotInheritable Class ThisWorkbook
     Friend Function GetReferencedRangeAddress(ByVal aNameStr As String) As String
         Try
             ' An unknown name gives an empty string instead of an exception.
-            Return CStr(Application.Names.Item(aNameStr).RefersTo)
+            Return CStr(Names.Item(aNameStr).RefersTo)
         Catch e As Exception
             Return String.Empty
         End Try
@@ -74,7 +74,7 @@ Partial Public NotInheritable Class ThisWorkbook
 
     Friend Function GetReferencedRange(ByVal aNameStr As String) As Excel.Range
         Try
-            Return Application.Names.Item(aNameStr).RefersToRange
+            Return Names.Item(aNameStr).RefersToRange
         Catch e As Exception
             Return Nothing
         End Try
@@ -159,11 +159,19 @@ Partial Public NotInheritable Class ThisWorkbook
         If aIsLock Then
             'Sperrinfos besorgen
             Dim lDocuInst As SAPConsBase.CDocuInstance = Globals.ThisWorkbook.SAPConnection.Documentation()
-            ' LockInfo is filled before LockWorkbook runs, so it stays set even when
-            ' LockWorkbook returns early over an already protected sheet.
-            Globals.ThisWorkbook.LockInfo.Released = DateTime.Now
-            Globals.ThisWorkbook.LockInfo.User = lDocuInst.User
-            Globals.ThisWorkbook.LockInfo.Database = lDocuInst.Database
+            ' LockInfo is filled only when no sheet is already protected, the case in which
+            ' LockWorkbook returns early.
+            Dim lIsAnySheetProtected As Boolean = False
+            For Each lSheet As Excel.Worksheet In Worksheets
+                If lSheet.ProtectContents Then
+                    lIsAnySheetProtected = True
+                End If
+            Next
+            If Not lIsAnySheetProtected Then
+                Globals.ThisWorkbook.LockInfo.Released = DateTime.Now
+                Globals.ThisWorkbook.LockInfo.User = lDocuInst.User
+                Globals.ThisWorkbook.LockInfo.Database = lDocuInst.Database
+            End If
 
             'lock me
             LockWorkbook(aPassword)
