@@ -392,6 +392,7 @@ Partial Public Class ThisWorkbook
             ' While disconnected, the value menus are disabled but not cleared. The buttons
             ' from the last connected refresh stay in them.
             Globals.Ribbons.SAPRibbon.btnRefresh.Enabled = False
+            Globals.Ribbons.SAPRibbon.btnDataMatrixNew.Enabled = False
             Globals.Ribbons.SAPRibbon.btnDataMatrixNew2.Enabled = False
 
             Globals.Ribbons.SAPRibbon.btnDataMatrixChange.Enabled = False
