@@ -152,8 +152,8 @@ Partial Public NotInheritable Class ThisWorkbook
             ' nested call skip all of this block.
             If Not m_IsSavingInProgress Then
                 m_IsSavingInProgress = True
-                m_SapHelper.WorkbookBeforeSaveEventHandler(Wb)
                 Try
+                    m_SapHelper.WorkbookBeforeSaveEventHandler(Wb)
                     ' We need to perform Save or SaveAsUI ourselves. If we leave it to Excel it will call
                     ' Application_WorkbookAfterSave for the cascaded Save, which then would cause the notification dialog
                     ' after save occuring twice!
