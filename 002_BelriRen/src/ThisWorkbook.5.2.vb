@@ -267,9 +267,9 @@ Partial Public NotInheritable Class ThisWorkbook
                             lRibbonButtonSingle.Label = lCharacteristicDefinition.Description
                             'replace condition by field.isKeyFigure funcction (throws exception in foreach above)
                             If String.Compare(lCharacteristicDefinition.CharId, "KEYFIG", False, CultureInfo.InvariantCulture) = 0 Then
-                                lRibbonButtonSingle.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("characteristic")
-                            Else
                                 lRibbonButtonSingle.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("keyfigure")
+                            Else
+                                lRibbonButtonSingle.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("characteristic")
                             End If
                             ' Tag carries the CharId, so each dynamic button names the
                             ' characteristic it was built for.
