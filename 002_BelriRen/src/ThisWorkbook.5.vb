@@ -241,6 +241,10 @@ Partial Public NotInheritable Class ThisWorkbook
 
             End If
 
+        Catch ex As CSapWorkbookException
+            If ex.MessageIcon <> Nothing Then
+                MessageBox.Show(ex.Message, R3Text("SAX"), MessageBoxButtons.OK, ex.MessageIcon)
+            End If
         Catch ex As Exception
             m_Log.Error("DownloadDataWKS", ex)
             MessageBox.Show(ex.ToString, R3Text("SAX"), MessageBoxButtons.OK, MessageBoxIcon.Error)
