@@ -90,7 +90,7 @@ Partial Public NotInheritable Class ThisWorkbook
             lContext = lContext Or ContextOptions.NotLogged
         Else
 
-            Dim lCellCount As Integer = aRange.Cells.Count
+            Dim lCellCount As Long = CLng(aRange.Cells.CountLarge)
             Dim lRowCount As Integer = aRange.Rows.Count
             Dim lColumnCount As Integer = aRange.Columns.Count
 
@@ -113,7 +113,7 @@ Partial Public NotInheritable Class ThisWorkbook
                 ' For one cell, Formula is a String. For several cells, SpecialCells throws when
                 ' none of them holds a formula. That exception is swallowed, so such a range is
                 ' treated as having no formula.
-                If lCellCount = 1 Then
+                If aRange.Cells.Count = 1 Then
                     lCellFormula = aRange.Formula
                 Else
                     Try
