@@ -70,7 +70,7 @@ Partial Public NotInheritable Class ThisWorkbook
             Globals.ThisWorkbook.AutoLock()
 
             Dim duration As TimeSpan = DateTime.Now.Subtract(startDownload)
-            m_Log.Perf("DownloadDataWKB - " & ActiveWorksheet.GetCodeName & " - END, duration: " & duration.ToString)
+            m_Log.Perf("DownloadDataWKB - " & If(ActiveWorksheet Is Nothing, String.Empty, ActiveWorksheet.GetCodeName) & " - END, duration: " & duration.ToString)
 
         End Try
     End Sub 'DownloadDataWKB
