@@ -227,9 +227,9 @@ Partial Public NotInheritable Class ThisWorkbook
                             Dim aSingleButton As Microsoft.Office.Tools.Ribbon.RibbonButton = Globals.Ribbons.SAPRibbon.Factory.CreateRibbonButton()
                             aSingleButton.Label = aDefiniton.Description
                             If String.Compare(aDefiniton.CharId, "KEYFIG", False, System.Globalization.CultureInfo.InvariantCulture) = 0 Then
-                                aSingleButton.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("characteristic")
-                            Else
                                 aSingleButton.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("keyfigure")
+                            Else
+                                aSingleButton.Image = Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("characteristic")
                             End If
                             ' The characteristic id rides on Tag; RibbonButtonSingle_Clicked
                             ' passes the clicked button on as sender to ProcessValues.
@@ -305,6 +305,7 @@ Partial Public NotInheritable Class ThisWorkbook
             ' Disconnected: every backend command and dynamic menu is turned off, and the pivot
             ' menu and build-up button are hidden.
             Globals.Ribbons.SAPRibbon.btnRefresh.Enabled = False
+            Globals.Ribbons.SAPRibbon.btnDataMatrixNew.Enabled = False
             Globals.Ribbons.SAPRibbon.btnDataMatrixNew2.Enabled = False
             Globals.Ribbons.SAPRibbon.btnDataMatrixChange.Enabled = False
             Globals.Ribbons.SAPRibbon.btnDataMatrixChange2.Enabled = False

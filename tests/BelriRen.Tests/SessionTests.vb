@@ -133,6 +133,7 @@ Public Class SessionTests
             Assert.False(w.Ribbon.grpSAP.Visible)
             Assert.False(w.Ribbon.tabConsolidation.Visible)
             Assert.False(w.Ribbon.btnLogoff.Enabled)
+            Assert.False(w.Ribbon.btnDataMatrixNew.Enabled)
             Assert.True(w.Ribbon.btnLogon.Enabled)
             Assert.DoesNotContain("DEMO", w.Session.Application.Caption)
         End Using
