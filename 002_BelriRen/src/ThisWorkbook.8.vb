@@ -182,7 +182,7 @@ Partial Public NotInheritable Class ThisWorkbook
         ' The counts are taken from the full selection before it is clipped to the used range.
         ' The lCells = 1 and row/column tests further down therefore describe what the user
         ' selected, not the clipped range.
-        Dim lCells As Integer = aRange.Cells.Count
+        Dim lCells As Long = CLng(aRange.Cells.CountLarge)
         Dim lRows As Integer = aRange.Rows.Count
         Dim lColumns As Integer = aRange.Columns.Count
 
@@ -208,7 +208,7 @@ Partial Public NotInheritable Class ThisWorkbook
         Dim lFormulas As Object = Nothing
 
         ' check for one cell or range
-        If lCells = 1 Then
+        If aRange.Cells.Count = 1 Then
 
             ' For a single cell, Formula is a String. It holds the formula, or the constant as
             ' text when the cell has no formula.

@@ -126,6 +126,13 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        Public ReadOnly Property CountLarge As Object
+            Get
+                If m_Mode <> 0 Then Return CLng(Count)
+                Return m_Areas.Sum(Function(a) CLng(a.Rows) * a.Cols)
+            End Get
+        End Property
+
         Public ReadOnly Property Row As Integer
             Get
                 Return Bounds.R1
