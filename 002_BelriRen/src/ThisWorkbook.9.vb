@@ -235,7 +235,7 @@ AddItem:
     ' Excel raises a COMException when the string cannot be resolved as a range. That is treated
     ' as a plain value.
     Try
-      Dim lCount As Integer = Me.Application(aStrRange).Rows.Count
+      Dim lCount As Integer = Me.Application.Range(aStrRange).Rows.Count
       lResult = True
     Catch lEx As System.Runtime.InteropServices.COMException
       lResult = False

@@ -137,12 +137,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Default Public ReadOnly Property _Default(Cell1 As Object, Optional Cell2 As Object = Nothing) As Range
-            Get
-                Return Range(Cell1, Cell2)
-            End Get
-        End Property
-
         ''' <summary>Parses an address ("B2", "'Sheet'!$A$1:$B$2,C3") or a name; throws COMException when it is none.</summary>
         Friend Function ParseRange(aSheet As Worksheet, aText As String) As Range
             Dim r As Range = TryParseRange(aSheet.m_Book, aSheet, aText)
