@@ -14,8 +14,7 @@ Friend Class frmAspect
         ' This handle is given back to FocusParent when the form closes.
         m_OriginalParenthWnd = FocusChild(Handle)
 
-        Dim myBitmap As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
-        Icon = Icon.FromHandle(myBitmap.GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
 
         Text = R3Text("SAC", Nothing)
         AccessibleName = Text
@@ -52,8 +51,8 @@ Friend Class frmAspect
                 Else
                     ' Any node already in treeNodes with the name "@" plus the first three
                     ' characters is used as the parent, including a top-level aspect node.
-                    ' SingleOrDefault throws if two such nodes exist.
-                    Dim parentNode = treeNodes.SingleOrDefault(Function(p) String.Compare(p.Name, "@" & hs.Substring(0, 3), StringComparison.InvariantCulture) = 0)
+                    ' If two such nodes exist, the first one is used.
+                    Dim parentNode = treeNodes.FirstOrDefault(Function(p) String.Compare(p.Name, "@" & hs.Substring(0, 3), StringComparison.InvariantCulture) = 0)
                     If parentNode Is Nothing Then
                         parentNode = New TreeNode
                         parentNode.Name = "@" & hs.Substring(0, 3)
