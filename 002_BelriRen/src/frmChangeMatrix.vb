@@ -180,8 +180,7 @@ Friend Class frmChangeMatrix
 
       ' Set the form icon
       Const MATRIX As String = "XLS"
-      Dim lIconBitmap As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images(MATRIX))
-      Me.Icon = System.Drawing.Icon.FromHandle(lIconBitmap.GetHicon)
+      Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images(MATRIX))
 
       ' Set the form text to include the application name and the name of the active matrix
       Me.Text = Declaration.R3Text("DOM", Nothing) & ": " & m_MatrixHeader.MatrixName
