@@ -91,7 +91,7 @@ Partial Friend Class frmCheckData
         ' Saved so that closing the form can return focus to the original parent window.
         m_OriginalParenthWnd = FocusChild(Handle)
 
-        Icon = System.Drawing.Icon.FromHandle(New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS")).GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         Text = R3Text("ERZ", Nothing)
         AccessibleName = Text
 		lblheader.Text = R3Text("ERV", Nothing) & " " & R3Text("ERW", Nothing)
@@ -267,7 +267,7 @@ Partial Friend Class frmCheckData
                                         ' ah, this is - sneaky
                                         If rngActive.Rows.Count <> 1 Then
                                             ' really bad - two-dimensional range used - delete!
-                                            AddLogLine(LogReason.AutocalculationTurnedOff, LogSeverity.Error, wksActive.GetCodeName, objMatrix.MatrixName, objChar.CharId, "", 0, "R" & CStr(objName.RefersTo))
+                                            AddLogLine(LogReason.BogusName, LogSeverity.Error, wksActive.GetCodeName, objMatrix.MatrixName, objChar.CharId, "", 0, "R" & CStr(objName.RefersTo))
                                             objChar.Value = String.Empty
                                             objName.Delete()
                                         Else
@@ -364,6 +364,7 @@ Partial Friend Class frmCheckData
             Next
 
             'check the ranges
+            Dim arNamesToDelete As New List(Of Excel.Name)
             For Each objName In Globals.ThisWorkbook.Names
                 Application.DoEvents()
 
@@ -372,7 +373,7 @@ Partial Friend Class frmCheckData
                     If (TypeOf objName.Parent Is Excel.Worksheet) Then
                         AddLogLine(LogReason.LocalSAPRangeName, LogSeverity.Warn, "", "", "", objName.Name)
                         If (aIsBruteForce) Then
-                            objName.Delete()
+                            arNamesToDelete.Add(objName)
                         Else
                             cmdRepair.Enabled = True
                         End If
@@ -382,7 +383,7 @@ Partial Friend Class frmCheckData
                         Catch
                             AddLogLine(LogReason.BogusSAPRangeName, LogSeverity.Warn, "", "", "", objName.Name)
                             If (aIsBruteForce) Then
-                                objName.Delete()
+                                arNamesToDelete.Add(objName)
                             Else
                                 cmdRepair.Enabled = True
                             End If
@@ -416,7 +417,7 @@ Partial Friend Class frmCheckData
                         If Not found Then
                             AddLogLine(LogReason.UnusedName, LogSeverity.Warn, "", "", "", objName.Name, 0, "R" & CStr(objName.RefersTo))
                             If (aIsBruteForce) Then
-                                objName.Delete()
+                                arNamesToDelete.Add(objName)
                             Else
                                 cmdRepair.Enabled = True
                             End If
@@ -424,6 +425,10 @@ Partial Friend Class frmCheckData
                         End If
                     End If
                 End If
+            Next
+
+            For Each objNameToDelete As Excel.Name In arNamesToDelete
+                objNameToDelete.Delete()
             Next
 
             'Check to see if all pivots still exist
