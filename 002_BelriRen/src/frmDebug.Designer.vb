@@ -305,7 +305,7 @@ Partial Class frmDebug
         'SaveFileDialog1
         '
         Me.SaveFileDialog1.DefaultExt = "txt"
-        Me.SaveFileDialog1.Filter = "Text files|*.csv"
+        Me.SaveFileDialog1.Filter = "Text files|*.txt"
         Me.SaveFileDialog1.OverwritePrompt = False
         Me.SaveFileDialog1.Title = "Select tracefile"
         '
