@@ -25,8 +25,7 @@ Friend Class frmDebug
         m_OriginalParenthWnd = FocusChild(Handle)
 
         ' Add any initialization after the InitializeComponent() call.
-        Dim bmap1 As Bitmap = New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = Icon.FromHandle(bmap1.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         ' The insertion order sets the order of the entries in the level list.
         Dim logLevels As New Dictionary(Of CLevel, String)
