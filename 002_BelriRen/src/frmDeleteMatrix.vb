@@ -18,8 +18,7 @@ Friend Class frmDeleteMatrix
         ' Keep this handle; FormClosing passes it to Utils.FocusParent.
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
 
-        Dim orgBitmap As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = Icon.FromHandle(orgBitmap.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         Me.Text = R3Text("DDM")
         Me.AccessibleName = Me.Text
