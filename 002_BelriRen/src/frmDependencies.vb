@@ -22,8 +22,7 @@ Friend Class frmDependencies
         ' The handle returned here is handed back to FocusParent when the form closes.
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
 
-        Dim aImage As New Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(aImage.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
 
         ' <language dependend texts>
         Me.Text = Declaration.R3Text("SPD", Nothing)
