@@ -17,8 +17,7 @@ Partial Friend Class frmDoc
         m_OriginalParenthWnd = FocusChild(Handle)
 
         'Set form icon
-        Dim mImage As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("info"))
-        Me.Icon = Icon.FromHandle(mImage.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("info"))
         Me.Text = R3Text("TED")
         Me.AccessibleName = Me.Text
         Me.cmdClose.Text = R3Text("CLS")
@@ -273,12 +272,15 @@ Partial Friend Class frmDoc
             ' the n-th colour cached by cmdLocked_Click. Any exception here is logged and
             ' swallowed so closing always goes on.
             If Not Me.cmdLocked.Enabled Then 'Return Locked cells to the cached color except when they are corrected format or no longer SAPLocked.
-                For Each mCell As Excel.Range In m_ActiveCell.Worksheet.UsedRange
-                    If String.Compare(ThisWorkbook.CellStyle.SAPLocked.ToString(), CType(mCell.Style(), Excel.Style).Name, StringComparison.InvariantCulture) = 0 Then
-                        mCell.Interior.ColorIndex = m_ColorIndex(mIndex)
-                        mIndex = mIndex + 1
-                    End If
-                Next ' Next cell 
+                Dim mCollection As Excel.Range = m_MatrixHeader.GetOutputRange
+                If mCollection IsNot Nothing Then
+                    For Each mCell As Excel.Range In mCollection
+                        If mIndex < m_ColorIndex.Count AndAlso String.Compare(ThisWorkbook.CellStyle.SAPLocked.ToString(), CType(mCell.Style(), Excel.Style).Name, StringComparison.InvariantCulture) = 0 Then
+                            mCell.Interior.ColorIndex = m_ColorIndex(mIndex)
+                            mIndex = mIndex + 1
+                        End If
+                    Next ' Next cell 
+                End If
             End If
             FocusParent(Me.Handle, m_OriginalParenthWnd)
         Catch ex As Exception
