@@ -14,9 +14,7 @@ Friend Class frmLockUnlock
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Dim frmIcon As Drawing.Bitmap
-        frmIcon = New Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("security"))
-        Me.Icon = Drawing.Icon.FromHandle(frmIcon.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("security"))
         cmdClose.Text = R3Text("CLS", Nothing)
         ToolTip1.SetToolTip(cmdClose, R3Text("CLW", Nothing))
         lblStatus.Text = R3Text("STA", Nothing) & ": "
