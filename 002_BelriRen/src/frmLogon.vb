@@ -41,8 +41,7 @@ Friend Class frmLogon
     End Sub
 
     Private Sub Initialize()
-        Dim resIcon As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(resIcon.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
 
         Me.Text = R3Text("LO0")
         'Set accessible name, allows JAWS to say the Form name
