@@ -173,9 +173,8 @@ Friend Class frmLogonAccess
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Dim loImg As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         'Der Bitmap Handle liefert die Ikone zurück
-        Icon = Icon.FromHandle(loImg.GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         Text = R3Text("LOS", Nothing)
         AccessibleName = Text
         'Texte im Formular setzen
@@ -239,6 +238,7 @@ Friend Class frmLogonAccess
     Private Sub More_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btMore.Click
         Try
             Dim loFormScreen As Screen = Screen.FromControl(Me)
+            Dim liMinWidth As Integer = MinimumSize.Width
             ' Restrict size to visible area on current screen
             MaximumSize = New Size(0, 0)
             ' Both limits are cleared first; otherwise the old fixed height would stop the form
@@ -251,7 +251,7 @@ Friend Class frmLogonAccess
             lblAccessPwd.Visible = True
             ' After the hidden rows become visible, the auto-sized form has grown, and the new
             ' height is pinned again.
-            MinimumSize = New Size(MinimumSize.Width, Height)
+            MinimumSize = New Size(liMinWidth, Height)
             MaximumSize = New Size(loFormScreen.WorkingArea.Width, Height)
         Catch ex As Exception
             m_Logger.Error("btnMore_Click", ex)
