@@ -441,8 +441,7 @@ Friend Class frmLogonR3
 
         m_Log.Info("R/3 Logon: start")
 
-        Dim iconSAP = New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("saplogon"))
-        Me.Icon = System.Drawing.Icon.FromHandle(iconSAP.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("saplogon"))
 
         Utils.SetFontSettings(Me)
 
@@ -482,6 +481,7 @@ Friend Class frmLogonR3
         Dim g As Graphics = Me.CreateGraphics
         cboSystem.Width = CInt(g.MeasureString("MMM", Me.Font).Width) + 25
         txtInstanceNumber.Width = CInt(g.MeasureString("00", Me.Font).Width) + 5
+        g.Dispose()
 
         cboTitle.Items.AddRange(CSapLogonIni.GetSAPLogonConnections().ToArray)
 
