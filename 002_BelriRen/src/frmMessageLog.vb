@@ -34,8 +34,7 @@ Friend Class frmMessageLog
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
 
         'Set the Form Icon
-        Dim bmpCurrent As New System.Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(bmpCurrent.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         Me.Text = Declaration.R3Text("EXC", Nothing)
         Me.AccessibleName = Me.Text
 
