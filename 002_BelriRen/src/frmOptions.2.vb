@@ -38,8 +38,7 @@ Partial Friend Class frmOptions
         'Dieser Aufruf ist für den Designer erforderlich.
         InitializeComponent()
 
-        Dim imgIcon As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(imgIcon.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
 
         'Beschriftungen extern bereitstellen
         Declaration.SetToolTip = ToolTip1
