@@ -81,7 +81,7 @@ Partial Friend Class frmOptions
             l_Control.DataSource = m_LastBidningSource
 
             If m_LastBidningSource.Count > 0 Then
-                Dim l_Graphics As Graphics = CreateGraphics()
+                Using l_Graphics As Graphics = CreateGraphics()
                 Dim l_Size As Integer
                 Dim l_Width As Integer
                 For Each l_BindingSource As CLookupData(Of String, String) In m_LastBidningSource
@@ -93,6 +93,7 @@ Partial Friend Class frmOptions
                 ' The drop-down is made as wide as the widest entry plus 15 pixels. For example, a
                 ' widest text of 120 gives 135.
                 l_Control.DropDownWidth = l_Width + 15
+                End Using
             End If
 
             ' An empty or missing ValueId selects the blank first entry.
@@ -175,7 +176,7 @@ Partial Friend Class frmOptions
             l_Value = l_CharUI.ValueId
             ' A value starting with "=" that names a referenced range is read from that range in
             ' the workbook. Any other value is used as typed.
-            If l_Value.StartsWith("=", StringComparison.InvariantCulture) AndAlso
+            If l_Value IsNot Nothing AndAlso l_Value.StartsWith("=", StringComparison.InvariantCulture) AndAlso
                 Globals.ThisWorkbook.IsRangeReferenced(l_Value.Substring(1)) Then
 
                 l_Value = Globals.ThisWorkbook.GetAppRangeValue(l_Value)
