@@ -28,8 +28,7 @@ Friend Class frmPerformJob
 
         Utils.SetFontSettings(Me)
 
-        Dim orgBitmap As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = Icon.FromHandle(orgBitmap.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         Text = R3Text("REF", Nothing)
         lblWorksheetFix.Text = R3Text("WKS", Nothing) & ":"
