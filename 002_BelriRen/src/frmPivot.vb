@@ -353,8 +353,7 @@ Friend Class frmPivot
 
         Utils.SetFontSettings(Me)
 
-        Dim imagereference As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(imagereference.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         MyBase.Text = R3Text("PVT")
         Me.AccessibleName = MyBase.Text 'scripting
         'texts
@@ -759,7 +758,7 @@ Friend Class frmPivot
                 For cnt As Integer = 1 To lLines
                     ' Values(0) is always present here because DataSelection passes only
                     ' characteristics with at least one value.
-                    aRecordset.Fields(lChar.CharId).Value = lChar.Values(0).ValueId & " - " & lChar.ValueDesc
+                    aRecordset.Fields(lChar.CharId).Value = lChar.Values(0).ValueId & " - " & lChar.Values(0).ValueDesc
 
                     aRecordset.Update()
                     aRecordset.MoveNext()
@@ -946,6 +945,7 @@ Friend Class frmPivot
 
                     m_Log.Error("Exception in method DataSelection", ex)
                     MessageBox.Show(ex.Message, R3Text("SAX"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
 
                 Finally
                     Try
@@ -1412,7 +1412,7 @@ Friend Class frmPivot
                 ' capped at 12. Example: periods 001 to 016 give "016", which parses to 16 and is
                 ' sent as "12".
                 If String.Compare(m_AspectId, "CS", StringComparison.InvariantCulture) = 0 Then
-                    If String.Compare(lChars.CharId, "POPER", StringComparison.InvariantCulture) = 0 OrElse String.Compare(lChars.CharId, "RYEAR", StringComparison.InvariantCulture) = 0 Then
+                    If (String.Compare(lChars.CharId, "POPER", StringComparison.InvariantCulture) = 0 OrElse String.Compare(lChars.CharId, "RYEAR", StringComparison.InvariantCulture) = 0) AndAlso lPivotChar.Values.Count > 0 Then
                         lChars.ValueId = lPivotChar.Values.Last.ValueId
 
                         Dim lIsNumeric As Integer

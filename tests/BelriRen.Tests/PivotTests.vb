@@ -93,7 +93,7 @@ Public Class PivotTests
             ' Table at B2 + 5 rows: data field, field names, then one line per customer.
             Assert.Equal("Sum of PivotData|||||", Text(w, 7, 2, 7))
             Assert.Equal("Version|Customer|Key figure||Grand Total|", Text(w, 8, 2, 7))
-            Assert.Equal("000 - |C100 - Alpha Trading Ltd|AMOUNT - |11500|11500|", Text(w, 9, 2, 7))
+            Assert.Equal("000 - Actual data|C100 - Alpha Trading Ltd|AMOUNT - Amount in company currency|11500|11500|", Text(w, 9, 2, 7))
             Assert.Contains("GetData SA lines=2", SAPConsBase.CSapSystem.Current.Calls)
             Dim lDef = w.Workbook.PivotTableStorage.PivotTables.Single()
             Assert.Equal("SA", lDef.AspectId)
@@ -140,7 +140,7 @@ Public Class PivotTests
             Assert.Null(PivotForm())
             Assert.Equal("GetData SA lines=1", SAPConsBase.CSapSystem.Current.Calls.Last())
             ' A single value loaded from the definition carries its description.
-            Assert.Equal("000 - Actual data|C200 - |AMOUNT - Amount in company currency|0|0|", Text(w, 9, 2, 7))
+            Assert.Equal("000 - Actual data|C200 - Beta Handels GmbH|AMOUNT - Amount in company currency|0|0|", Text(w, 9, 2, 7))
             Assert.Equal({"C200"}, w.Workbook.PivotTableStorage.PivotTables.Single().PivotChars(1).PivotTableValues.Select(Function(v) v.ValueID).ToArray())
         End Using
     End Sub
@@ -230,9 +230,9 @@ Public Class PivotTests
             Finish(lForm, "CROSS")
             ' 2 customers x 2 key figures, the last one changing fastest; 3 decimals for QUANTITY.
             Assert.Contains("GetData SA lines=4", SAPConsBase.CSapSystem.Current.Calls)
-            Assert.Equal("000 - |C100 - Alpha Trading Ltd|AMOUNT - Amount in company currency|11500|11500", Text(w, 9, 2, 6))
-            Assert.Equal("000 - |C100 - Alpha Trading Ltd|QUANTITY - Quantity in base unit|0|0", Text(w, 10, 2, 6))
-            Assert.Equal("000 - |C200 - Beta Handels GmbH|QUANTITY - Quantity in base unit|120|120", Text(w, 12, 2, 6))
+            Assert.Equal("000 - Actual data|C100 - Alpha Trading Ltd|AMOUNT - Amount in company currency|11500|11500", Text(w, 9, 2, 6))
+            Assert.Equal("000 - Actual data|C100 - Alpha Trading Ltd|QUANTITY - Quantity in base unit|0|0", Text(w, 10, 2, 6))
+            Assert.Equal("000 - Actual data|C200 - Beta Handels GmbH|QUANTITY - Quantity in base unit|120|120", Text(w, 12, 2, 6))
         End Using
     End Sub
 
