@@ -110,8 +110,7 @@ Friend Class frmPreset
         m_OriginalParenthWnd = FocusChild(Me.Handle)
 
         ' icona giusta (di excel)
-        Dim iconLib As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Icon = Drawing.Icon.FromHandle(iconLib.GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         Text = R3Text("PRE", Nothing)
         AccessibleName = Text
