@@ -55,8 +55,7 @@ Friend Class frmRefreshPvt
         SetFontSettings(Me)
 
         ' Set Icon
-        Dim bmp As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Icon = Icon.FromHandle(bmp.GetHicon())
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         ' apply the handed over values to the form
         If m_PivotAction = PivotAction.Refresh Then
@@ -184,6 +183,8 @@ Friend Class frmRefreshPvt
 
                 'S.Remove the PivotTable from collection
                 Globals.ThisWorkbook.PivotTableStorage.PivotTables.Remove(aPivotTableXml)
+                Dim lEntry As CData = m_PivotTableNames.FirstOrDefault(Function(d) String.Compare(d.PivotTableName, aPivotTableXml.Name, StringComparison.InvariantCulture) = 0)
+                If lEntry IsNot Nothing Then m_PivotTableNames.Remove(lEntry)
                 'E. NOTE 1436153.
             Catch ex As Exception
                 MessageBox.Show(ex.Message, R3Text("SAX"), MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -203,17 +203,20 @@ Public Class PivotTests
             CreateSalesPivot(w, "J2", "SECOND")
             Assert.Equal({"FIRST", "SECOND"}, Pivots(w))
             Dim lListed As String() = Nothing
+            Dim lLeft As String() = Nothing
             w.Answer("frmRefreshPvt", Sub(f)
                                           Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridPivotTableNames")
                                           lListed = lGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
                                           lGrid.CurrentCell = lGrid.Rows(1).Cells(0)
                                           Workbench.Press(f, "cmdOK")
+                                          lLeft = lGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)).ToArray()
                                       End Sub)
             w.Answer("BelriRen", Sub(f) Workbench.Press(f, "Yes"))
             w.Sheet.Range("A30").Select()
             w.Ribbon.btnDeletePivot.PerformClick()
             Assert.Empty(w.Unanswered)
             Assert.Equal({"FIRST", "SECOND"}, lListed)
+            Assert.Equal({"FIRST"}, lLeft)
             Assert.Equal({"FIRST"}, w.Workbook.PivotTableStorage.PivotTables.Select(Function(p) p.Name).ToArray())
             Assert.Equal("|", Text(w, 9, 10, 11))
         End Using
