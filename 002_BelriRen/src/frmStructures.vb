@@ -22,8 +22,7 @@ Friend Class frmStructures
 
         Utils.SetFontSettings(Me)
 
-        Dim bmpImg As Bitmap = New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = System.Drawing.Icon.FromHandle(bmpImg.GetHicon())
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         'formTitle
         Me.Text = R3Text("OBJ")
