@@ -39,8 +39,7 @@ Friend Class frmSubHierarchy
         InitializeComponent()
 
         'R3Tools icon
-        Dim reg As Drawing.Bitmap = New Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-        Me.Icon = Drawing.Icon.FromHandle(reg.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
         Me.Text = R3Text("SHI", Nothing) 'Select parts of hierarchy
 
