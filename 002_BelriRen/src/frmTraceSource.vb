@@ -22,8 +22,7 @@ Friend Class frmTraceSource
 		Me.InitializeComponent()
 		SetFontSettings(Me)
 
-		Dim oIcon1 As New System.Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-		Me.Icon = System.Drawing.Icon.FromHandle(oIcon1.GetHicon())
+		Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
 		Me.Text = R3Text("CSC", Nothing)
 		Me.AccessibleName = Me.Text
