@@ -52,10 +52,7 @@ Friend Class frmUndo
         Utils.SetFontSettings(Me)
 
         'Set Icon as excel icon so that in TaskBar we all get the same one.
-        Dim oBmp As New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images(IMG_SHEET_NODE))
-
-        'Set Icon as excel icon so that in TaskBar we all get the same one.
-        Icon = Icon.FromHandle(oBmp.GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images(IMG_SHEET_NODE))
 
         ' The node image keys below must exist in this list.
         tvList.ImageList = Globals.Ribbons.SAPRibbon.ImgListMagenta
@@ -293,9 +290,9 @@ Friend Class frmUndo
                     For Each lNode In getNodes()
                         ' Attribute and characteristic group nodes are also drawn with the sheet
                         ' image, so this pass removes every group that got no differences as well
-                        ' as empty sheets. It runs after the report pass, so a report that is
-                        ' empty only now is kept.
-                        If lNode.ImageKey = IMG_SHEET_NODE Then
+                        ' as empty sheets. Reports are checked again here after their groups, so a
+                        ' report that is empty only now is removed too.
+                        If lNode.ImageKey = IMG_SHEET_NODE OrElse lNode.ImageKey = IMG_MATRIX_NODE Then
                             If lNode.Nodes.Count = 0 Then
                                 lNode.Remove()
                             Else
@@ -384,7 +381,7 @@ Friend Class frmUndo
         ' Now load back metadata from backup table
         For Each lTreenode As TreeNode In getNodes()
             ' Accepted Delete entries are removed from the backup collection. Errors in this
-            ' branch are not caught here, so one failure stops the remaining nodes.
+            ' branch are logged and shown, and the loop goes on with the next node.
             If lTreenode.ImageKey = IMG_OK_NODE Then
                 Dim lMatrixHeaderXmlBackup As CMatrixBackupHeaderXml = DirectCast(lTreenode.Tag, CMatrixBackupHeaderXml)
 
@@ -393,14 +390,19 @@ Friend Class frmUndo
                     Continue For
                 End If
 
-                Select Case lMatrixHeaderXmlBackup.Action
-                    Case MatrixHeaderUndoType.Delete
-                        m_MatrixHeaderUndoCollectionXml.MatrixHeaders.Remove(lMatrixHeaderXmlBackup)
-                    Case MatrixHeaderUndoType.Metadata
-                        Globals.ThisWorkbook.MatrixHeaders.GetMatrixHeader(lMatrixHeaderXmlBackup.SheetCodeName, lMatrixHeaderXmlBackup.MatrixName).AssignHeaderTo(lMatrixHeaderXmlBackup)
-                    Case MatrixHeaderUndoType.Names
-                        Globals.ThisWorkbook.MatrixHeaders.GetMatrixHeader(lMatrixHeaderXmlBackup.SheetCodeName, lMatrixHeaderXmlBackup.MatrixName).AssignCharacteristicsTo(lMatrixHeaderXmlBackup, Globals.ThisWorkbook)
-                End Select
+                Try
+                    Select Case lMatrixHeaderXmlBackup.Action
+                        Case MatrixHeaderUndoType.Delete
+                            m_MatrixHeaderUndoCollectionXml.MatrixHeaders.Remove(lMatrixHeaderXmlBackup)
+                        Case MatrixHeaderUndoType.Metadata
+                            Globals.ThisWorkbook.MatrixHeaders.GetMatrixHeader(lMatrixHeaderXmlBackup.SheetCodeName, lMatrixHeaderXmlBackup.MatrixName).AssignHeaderTo(lMatrixHeaderXmlBackup)
+                        Case MatrixHeaderUndoType.Names
+                            Globals.ThisWorkbook.MatrixHeaders.GetMatrixHeader(lMatrixHeaderXmlBackup.SheetCodeName, lMatrixHeaderXmlBackup.MatrixName).AssignCharacteristicsTo(lMatrixHeaderXmlBackup, Globals.ThisWorkbook)
+                    End Select
+                Catch ex As Exception
+                    m_Log.Error("CMDok_Click, accept", ex)
+                    MessageBox.Show(ex.ToString, R3Text("SAX"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End Try
             ElseIf lTreenode.ImageKey = IMG_UNDO_NODE Then
                 Dim lMatrixHeaderUndoXml As CMatrixBackupHeaderXml = DirectCast(lTreenode.Tag, CMatrixBackupHeaderXml)
                 If lMatrixHeaderUndoXml IsNot Nothing Then
