@@ -26,8 +26,7 @@ Friend Class frmUpload
         ' Kept for FormClosing, which hands focus back to this window.
         m_OriginalParenthWnd = Utils.FocusChild(Me.Handle)
         ' The form gets its own icon
-        Dim xlsBitMap As New Drawing.Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
-        Me.Icon = Drawing.Icon.FromHandle(xlsBitMap.GetHicon)
+        Me.Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images.Item("XLS"))
         Me.Text = R3Text("ULD")
         Me.AccessibleName = Me.Text
         'Add any initialization after the InitializeComponent() call
