@@ -129,6 +129,7 @@ Partial Friend Class frmValue
                     Next
                 Next
             Catch ex As ApplicationException
+                hhierIds.Clear()
                 m_Log.Error("Exception when reading hierarchies: ", ex)
                 MessageBox.Show(ex.Message, Declaration.R3Text("SAX", Nothing), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
