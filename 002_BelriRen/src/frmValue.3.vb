@@ -439,7 +439,7 @@ Partial Friend Class frmValue
                         _formula.TextType = SAPConsBase.TextType.None
                         If optHorizontal.Checked Then
                             m_ActiveCell.Offset(0, _row).Formula = _formula.BuildFormula()
-                            If Not chkFormat.Checked Then
+                            If chkFormat.Checked Then
                                 m_ActiveCell.Offset(0, _row).VerticalAlignment = Excel.XlVAlign.xlVAlignTop
                             End If
                         Else
