@@ -60,8 +60,8 @@ Partial Friend Class frmValue
                     m_ActiveCell.Offset(row, 0).Formula = aAttribute.BuildFormula
                 Next
             End If
-        Catch
-
+        Catch ex As Exception
+            ShowError(m_Log, "AttributeValues", ex)
         End Try
     End Sub
 #End Region
@@ -254,6 +254,7 @@ Partial Friend Class frmValue
             ' Runs in Finally so the grid is rebound even if loading fails. The preselection is
             ' only applied after binding has resumed.
             ValueDataBindingSource.ResumeBinding()
+            _graphicsObject.Dispose()
 
             If preSelect Is Nothing = False Then
                 ValueDataBindingSource.Position = m_ValueDataCollection.IndexOf(preSelect)
@@ -575,7 +576,7 @@ Partial Friend Class frmValue
 
             ' OK and subtree stay disabled on the compound tab and are only enabled on the values
             ' tab when values have been loaded.
-            If m_CharValues IsNot Nothing AndAlso m_CharValues.Count > 0 Then
+            If m_CharValues IsNot Nothing AndAlso m_CharValues.Count > 0 AndAlso m_ValueDataCollection.Any(Function(p) Not String.IsNullOrEmpty(p.ValueId)) Then
                 cmdOK.Enabled = True
                 cmdSubTree.Enabled = True
             End If
