@@ -48,11 +48,7 @@ Partial Friend Class frmValueSelector
 
         Try
 
-            Dim oBitmap As Bitmap
-
-            oBitmap = New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
-
-            Icon = Icon.FromHandle(oBitmap.GetHicon)
+            Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
 
             'Localization
             btnOk.Text = R3Text("OKY", Nothing)
@@ -150,6 +146,7 @@ Partial Friend Class frmValueSelector
 
             If lv_Size > lv_MaxSize Then lv_MaxSize = lv_Size
         Next
+        lv_Graphics.Dispose()
 
         ValueDataGridViewTextBoxColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.NotSet
         ' The column gets the widest measured value plus 5 pixels, e.g. 54 gives 59; with no data
