@@ -208,7 +208,7 @@ Friend Class frmJob
     ' The handle is kept so FormClosing can hand it back to FocusParent.
     m_OriginalParenthWnd = FocusChild(Handle)
 
-    Icon = System.Drawing.Icon.FromHandle(New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS")).GetHicon)
+    Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
     Text = R3Text("JOB", Nothing)
     AccessibleName = Text
     cmdBack.Text = R3Text("BCK", Nothing)

@@ -80,7 +80,7 @@ Friend Class frmNewMatrix
         m_OriginalParenthWnd = Utils.FocusChild(Handle)
         Utils.SetFontSettings(Me)
 
-        Icon = System.Drawing.Icon.FromHandle(New Bitmap(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS")).GetHicon)
+        Icon = ToIcon(Globals.Ribbons.SAPRibbon.ImgListMagenta.Images("XLS"))
         Text = Declaration.R3Text("DOM", Nothing)
         AccessibleName = Text
         lblName.Text = Declaration.R3Text("DMN", Nothing)
