@@ -451,7 +451,7 @@ Imports SAPConsR3.Transactions
         Dim lName As Name
         Try
             ' Names.Item raises when the name does not exist, and that is mapped to Nothing.
-            lName = Me.Application.Names.Item(aNameStr)
+            lName = Me.Names.Item(aNameStr)
         Catch ex As Exception
             lName = Nothing
         End Try
@@ -460,7 +460,7 @@ Imports SAPConsR3.Transactions
     Friend Function GetReferencedRangeAddress(ByVal aNameStr As String) As String
         Dim lRangeAddress As String
         Try
-            lRangeAddress = CStr(Me.Application.Names.Item(aNameStr).RefersTo)
+            lRangeAddress = CStr(Me.Names.Item(aNameStr).RefersTo)
         Catch ex As Exception
             lRangeAddress = String.Empty
         End Try
@@ -471,7 +471,7 @@ Imports SAPConsR3.Transactions
         Try
             ' RefersToRange raises when the name is missing or refers to a constant or formula
             ' rather than cells.
-            lRange = Me.Application.Names.Item(aNameStr).RefersToRange
+            lRange = Me.Names.Item(aNameStr).RefersToRange
         Catch ex As Exception
             lRange = Nothing
         End Try
