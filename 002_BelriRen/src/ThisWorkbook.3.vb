@@ -21,9 +21,9 @@ Partial Public NotInheritable Class ThisWorkbook
                 ' flag makes that nested call skip the handler and let Excel save normally.
                 If Not m_IsSavingInProgress Then
                     m_IsSavingInProgress = True
-                    m_SapHelper.WorkbookBeforeSaveEventHandler(Wb)
 
                     Try
+                        m_SapHelper.WorkbookBeforeSaveEventHandler(Wb)
                         If SaveAsUI Then
                             ' Cancelling stops Excel's own Save As dialog, so the save is done
                             ' here through a dialog that offers only the .xlsm filter.
