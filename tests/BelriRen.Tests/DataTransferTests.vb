@@ -4,7 +4,7 @@ Imports SAPConsBase
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
-''' <summary>Reading data from SAP into matrices and writing it back (J16-J23).</summary>
+''' <summary>Reading data from SAP into matrices and writing it back.</summary>
 <Collection("Workbook")>
 Public Class DataTransferTests
     Private Shared ReadOnly m_Hidden As New Dictionary(Of String, String) From {{"VERSION", "000"}, {"COAREA", "1000"}, {"ACCOUNT", "430000"}, {"KEYFIG", "AMOUNT"}}
@@ -67,7 +67,7 @@ Public Class DataTransferTests
     End Function
 
     <Fact>
-    Public Sub J16_ImportActiveMatrixFillsTheDataAreaFromTheDataSet()
+    Public Sub ImportActiveMatrixFillsTheDataAreaFromTheDataSet()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -83,7 +83,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J16_DataEntryMatrixAsksBeforeOverwriting()
+    Public Sub DataEntryMatrixAsksBeforeOverwriting()
         Using w As New Workbench()
             Logon(w)
             Dim lHeader As CMatrixHeader = SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"}, True)
@@ -104,7 +104,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J22_WriteWorksheetPostsTheTypedValuesAndAnImportReadsThemBack()
+    Public Sub WriteWorksheetPostsTheTypedValuesAndAnImportReadsThemBack()
         Using w As New Workbench()
             Logon(w)
             Dim lHeader As CMatrixHeader = SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"}, True)
@@ -136,7 +136,7 @@ Public Class DataTransferTests
     End Function
 
     <Fact>
-    Public Sub J17_RefreshImportsEveryMatrixOfTheVisibleSheets()
+    Public Sub RefreshImportsEveryMatrixOfTheVisibleSheets()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -156,7 +156,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J17_LogonRefreshesLoadedMatricesWhenAutomaticRefreshIsOn()
+    Public Sub LogonRefreshesLoadedMatricesWhenAutomaticRefreshIsOn()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -171,7 +171,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J18_ImportWorksheetReadsOnlyTheActiveSheetsMatrices()
+    Public Sub ImportWorksheetReadsOnlyTheActiveSheetsMatrices()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -188,7 +188,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J19_ImportSelectedRangeReadsOnlyTheSelectedCells()
+    Public Sub ImportSelectedRangeReadsOnlyTheSelectedCells()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712", "4713"}, {"001", "002", "003"})
@@ -203,7 +203,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J19_SelectionTooSmallOrOfSeveralAreasIsRefused()
+    Public Sub SelectionTooSmallOrOfSeveralAreasIsRefused()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -219,7 +219,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J20_ReloadStructuresThenImportsIfTheUserAgrees()
+    Public Sub ReloadStructuresThenImportsIfTheUserAgrees()
         Using w As New Workbench()
             Logon(w)
             Dim lHeader As CMatrixHeader = SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -244,7 +244,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J21_ScheduledWorkbookImportRunsFromTheSchedulerTimer()
+    Public Sub ScheduledWorkbookImportRunsFromTheSchedulerTimer()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"})
@@ -268,7 +268,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J21_TypingOverASapCellKeyReloadsTheMatrixFromTheScheduler()
+    Public Sub TypingOverASapCellKeyReloadsTheMatrixFromTheScheduler()
         Using w As New Workbench()
             Logon(w)
             SetUpMatrix(w, "M1", 3, {"4713", "4711"}, {"001", "002"})
@@ -297,8 +297,8 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J22_TestRunAndCancelPostNothing_PostedValuesSurviveARestart()
-        Dim lFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "j12-" & Guid.NewGuid().ToString("N") & ".xlsx")
+    Public Sub TestRunAndCancelPostNothing_PostedValuesSurviveARestart()
+        Dim lFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-" & Guid.NewGuid().ToString("N") & ".xlsx")
         Dim lStore As String
         Using w As New Workbench()
             Logon(w)
@@ -331,7 +331,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J22_RefusedValuesGivePartialOutcomeAndTheMessageLog()
+    Public Sub RefusedValuesGivePartialOutcomeAndTheMessageLog()
         Using w As New Workbench()
             Logon(w)
             Dim lHeader As CMatrixHeader = SetUpMatrix(w, "M1", 3, {"4711", "9999"}, {"001", "002"}, True)
@@ -351,7 +351,7 @@ Public Class DataTransferTests
             Assert.Equal(500.0, Expected("4711", "001"))
             Dim lLog As frmMessageLog = Application.OpenForms.OfType(Of frmMessageLog)().Single()
             Assert.True(lLog.HasMessages)
-            ' J56: a double-click on the refused line's message jumps to its data cell (the 9999 row).
+            ' A double-click on the refused line's message jumps to its data cell (the 9999 row).
             Dim lTree As TreeView = Workbench.Find(Of TreeView)(lLog, "lstTxtError")
             lTree.SelectedNode = lTree.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).First(Function(n) n.Tag IsNot Nothing)
             GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lTree, {EventArgs.Empty})
@@ -360,7 +360,7 @@ Public Class DataTransferTests
     End Sub
 
     <Fact>
-    Public Sub J23_WriteWorkbookPostsTheMatricesOfEverySheet()
+    Public Sub WriteWorkbookPostsTheMatricesOfEverySheet()
         Using w As New Workbench()
             Logon(w)
             ImportAndType(w, SetUpMatrix(w, "M1", 3, {"4711", "4712"}, {"001", "002"}, True), 111)

@@ -81,7 +81,7 @@ Public Class PivotTests
     End Function
 
     <Fact>
-    Public Sub J32_NewPivotReadsTheAspectAndCreatesATableWithItsDefinition()
+    Public Sub NewPivotReadsTheAspectAndCreatesATableWithItsDefinition()
         Using w As New Workbench()
             w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
@@ -104,7 +104,7 @@ Public Class PivotTests
     End Sub
 
     <Fact>
-    Public Sub J32_UsageAndPositionChosenInTheGridShapeThePivot()
+    Public Sub UsageAndPositionChosenInTheGridShapeThePivot()
         Using w As New Workbench()
             w.LogonDemo()
             Dim lForm As BelriRen.frmPivot = OpenNewPivot(w, "B2", "CS")
@@ -126,7 +126,7 @@ Public Class PivotTests
     End Sub
 
     <Fact>
-    Public Sub J33_ChangePivotOpensTheStoredDefinitionAndReadsAgain()
+    Public Sub ChangePivotOpensTheStoredDefinitionAndReadsAgain()
         Using w As New Workbench()
             w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
@@ -146,7 +146,7 @@ Public Class PivotTests
     End Sub
 
     <Fact>
-    Public Sub J34_RefreshPivotReadsTheDataAgain()
+    Public Sub RefreshPivotReadsTheDataAgain()
         Using w As New Workbench()
             w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")
@@ -161,7 +161,7 @@ Public Class PivotTests
     End Sub
 
     <Fact>
-    Public Sub J34_APivotOfTheReopenedWorkbookIsRefreshed()
+    Public Sub APivotOfTheReopenedWorkbookIsRefreshed()
         Dim lFile As String = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "pivot.xlsx")
         Using w As New Workbench()
             w.LogonDemo()
@@ -178,7 +178,7 @@ Public Class PivotTests
     End Sub
 
     <Fact>
-    Public Sub J35_DeletePivotClearsItsRangeAndRemovesItsDefinition()
+    Public Sub DeletePivotClearsItsRangeAndRemovesItsDefinition()
         Using w As New Workbench()
             w.LogonDemo()
             CreateSalesPivot(w, "B2", "SALES")

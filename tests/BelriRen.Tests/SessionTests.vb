@@ -44,7 +44,7 @@ Public Class SessionTests
     End Sub
 
     <Fact>
-    Public Sub J2_LogonFromATraceFileConnectsToTheSystemAndUserItRecords()
+    Public Sub LogonFromATraceFileConnectsToTheSystemAndUserItRecords()
         Using w As New Workbench()
             Dim lFile As String = w.TraceTo(True)
             w.Session.RunMacro("Logon", "R/3", "QAS", "", "PLANNER", "plan2024", "EN", "", "200", "", "")
@@ -166,7 +166,7 @@ Public Class SessionTests
     End Sub
 
     <Fact>
-    Public Sub J56_LogonToASystemWithoutTheMatrixsAspectLogsItAsDeactivated()
+    Public Sub LogonToASystemWithoutTheMatrixsAspectLogsItAsDeactivated()
         Using w As New Workbench()
             w.Workbook.MatrixHeaders.NewMatrix(BelriRen.WorksheetExtensions.GetCodeName(w.Sheet), "M1", "CSX01")
             Dim lData As XElement = XElement.Load(SAPConsBase.CSapSystem.DefaultDataSetFile)

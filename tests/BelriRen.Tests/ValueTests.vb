@@ -3,7 +3,7 @@ Imports Microsoft.Office.Tools.Ribbon
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
-''' <summary>Values, sets, hierarchies, attributes, F4, structures and the cell formulas (issue 13).</summary>
+''' <summary>Values, sets, hierarchies, attributes, F4, structures and the cell formulas.</summary>
 <Collection("Workbook")>
 Public Class ValueTests
 
@@ -75,7 +75,7 @@ Public Class ValueTests
 #Region "Jobs"
 
     <Fact>
-    Public Sub J24_SingleValuesWriteKeyAndTextFormulasAndNameTheirRange()
+    Public Sub SingleValuesWriteKeyAndTextFormulasAndNameTheirRange()
         Using w As New Workbench()
             StartWithMatrix(w)
             Assert.Equal({"VERSION", "PERIOD", "COAREA", "COSTCENTER", "ACCOUNT", "KEYFIG"}, w.Ribbon.mnuSingleValues.Items.OfType(Of RibbonButton)().Select(Function(b) CStr(b.Tag)))
@@ -92,7 +92,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J24_ANonEmptyCellAsksBeforeItIsOverwritten()
+    Public Sub ANonEmptyCellAsksBeforeItIsOverwritten()
         Using w As New Workbench()
             StartWithMatrix(w)
             w.Sheet.Range("B5").Value = "keep"
@@ -106,7 +106,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J25_ASetWritesItsMembersAsAStructure()
+    Public Sub ASetWritesItsMembersAsAStructure()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -120,7 +120,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J26_AHierarchyWritesIndentedNodesAndGroupsTheRows()
+    Public Sub AHierarchyWritesIndentedNodesAndGroupsTheRows()
         Using w As New Workbench()
             StartWithMatrix(w)
             w.Sheet.Range("B5").Select()
@@ -138,7 +138,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J27_AttributesOfAKeyRangeBecomeSapCellAttributeFormulas()
+    Public Sub AttributesOfAKeyRangeBecomeSapCellAttributeFormulas()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
             WriteCostCentres(w, lHeader, "B5", "4711", "4712")
@@ -158,7 +158,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J28_TheF4HotKeyOpensTheValueHelpOfTheCellAndReplacesItsValue()
+    Public Sub TheF4HotKeyOpensTheValueHelpOfTheCellAndReplacesItsValue()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
             WriteCostCentres(w, lHeader, "B5", "4711", "4712")
@@ -181,7 +181,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J28_TheCellsDropDownEvaluatesTheF4ValidationAndOpensTheValueHelp()
+    Public Sub TheCellsDropDownEvaluatesTheF4ValidationAndOpensTheValueHelp()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = StartWithMatrix(w)
             WriteCostCentres(w, lHeader, "B5", "4711", "4712")
@@ -196,7 +196,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J28_F4OnAStructureCellOpensTheStructuresDialog()
+    Public Sub F4OnAStructureCellOpensTheStructuresDialog()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -214,7 +214,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J29_DeletingAStructureInTheDialogClearsItsCells()
+    Public Sub DeletingAStructureInTheDialogClearsItsCells()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "OVERHEAD")
@@ -232,7 +232,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J29_RefreshRereadsTheSetFromSapAndRewritesItsCells()
+    Public Sub RefreshRereadsTheSetFromSapAndRewritesItsCells()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -250,7 +250,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J29_RefreshKeepsTwoMembersShownWithIdDownTheColumn()
+    Public Sub RefreshKeepsTwoMembersShownWithIdDownTheColumn()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT", Sub(f) Workbench.Find(Of CheckBox)(f, "chkShowID").Checked = True)
@@ -266,7 +266,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J29_ChangeChoosesAnotherSetAndApplyRewritesTheCells()
+    Public Sub ChangeChoosesAnotherSetAndApplyRewritesTheCells()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -291,7 +291,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J29_AMatrixWithoutStructuresSaysSoAndShowsNoDialog()
+    Public Sub AMatrixWithoutStructuresSaysSoAndShowsNoDialog()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -312,7 +312,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J31_ModifyObjectChangesTheSetAndItsQueuedRefreshRewritesTheCells()
+    Public Sub ModifyObjectChangesTheSetAndItsQueuedRefreshRewritesTheCells()
         Using w As New Workbench()
             StartWithMatrix(w)
             InsertSet(w, "FRONT")
@@ -326,7 +326,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J61_J62_FormulasShowCachedTextsAndAttributesFromSap()
+    Public Sub FormulasShowCachedTextsAndAttributesFromSap()
         Using w As New Workbench()
             w.Sheet.Range("B2").Formula = "=SAPCell(""ACCOUNT"",""430000"",0,"""","""","""","""",0,0,"""",0,False,False,14)"
             Assert.Equal("# ??? #", Shown(w, "B2"))
@@ -345,7 +345,7 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Public Sub J63_J66_MatrixFunctionsEchoAndModifySapCell()
+    Public Sub MatrixFunctionsEchoAndModifySapCell()
         Using w As New Workbench()
             StartWithMatrix(w)
             w.Sheet.Range("A1").Formula = "=SAPScale(""Sheet1"",""M1"")"

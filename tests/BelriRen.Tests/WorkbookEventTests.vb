@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
 
-''' <summary>Security, origin of data, job manager, the cell menu and Excel's events (issue 15).</summary>
+''' <summary>Security, origin of data, job manager, the cell menu and Excel's events.</summary>
 <Collection("Workbook")>
 Public Class WorkbookEventTests
 
@@ -28,7 +28,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J38_LockThenUnlockWithTheRightPasswordOnly()
+    Public Sub LockThenUnlockWithTheRightPasswordOnly()
         Using w As New Workbench()
             LogOn(w)
             Dim lLockLabel As String = w.Ribbon.btnSecurityLockUnlock.Label
@@ -68,7 +68,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J38_DifferentPasswordsKeepTheDialogOpen()
+    Public Sub DifferentPasswordsKeepTheDialogOpen()
         Using w As New Workbench()
             LogOn(w)
             Dim lOpenAfter As Boolean
@@ -89,8 +89,8 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J52_J53_SaveStoresTheStateAndTheReopenedFileLoadsIt()
-        Dim lFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-j53-" & Guid.NewGuid().ToString("N") & ".xlsm")
+    Public Sub SaveStoresTheStateAndTheReopenedFileLoadsIt()
+        Dim lFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "belriren-" & Guid.NewGuid().ToString("N") & ".xlsm")
         Using w As New Workbench()
             LogOn(w)
             LockDialog(w, "secret")
@@ -108,7 +108,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J53_CancelledSaveAsWritesNothing()
+    Public Sub CancelledSaveAsWritesNothing()
         Using w As New Workbench()
             Dim lAsked As String = Nothing
             w.Session.Application.SaveAsFilenameHandler = Function(aName, aFilter)
@@ -122,7 +122,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J54_CloseRunsTheCloseMacroAndShutdownLogsOff()
+    Public Sub CloseRunsTheCloseMacroAndShutdownLogsOff()
         Using w As New Workbench()
             LogOn(w)
             Dim lMacros As New CustomerMacros()
@@ -135,7 +135,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J55_ActivateAndDeactivateRunTheCustomerMacros()
+    Public Sub ActivateAndDeactivateRunTheCustomerMacros()
         Using w As New Workbench()
             Dim lMacros As New CustomerMacros()
             w.Session.Application.MacroModule = lMacros
@@ -147,7 +147,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J57_NewSheetsGetUniqueCodeNames()
+    Public Sub NewSheetsGetUniqueCodeNames()
         Using w As New Workbench()
             w.Session.Workbook.Worksheets.Add()
             w.Session.Workbook.Worksheets.Add()
@@ -158,7 +158,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J58_EditingALockedCellAsksFirst()
+    Public Sub EditingALockedCellAsksFirst()
         Using w As New Workbench()
             Dim lCell As Excel.Range = w.Sheet.Range("C3")
             lCell.Style = "SAPLocked"
@@ -193,7 +193,7 @@ Public Class WorkbookEventTests
     End Function
 
     <Fact>
-    Public Sub J40_OriginOfTheActiveMatrixIsShownAndPrinted()
+    Public Sub OriginOfTheActiveMatrixIsShownAndPrinted()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.Sheet.Range("F10").Select()
@@ -209,7 +209,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J40_PrintOverOccupiedCellsAsksAndNoWritesNothing()
+    Public Sub PrintOverOccupiedCellsAsksAndNoWritesNothing()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.Sheet.Range("A1").Select()
@@ -224,7 +224,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J41_TraceSourceExplainsADataCell()
+    Public Sub TraceSourceExplainsADataCell()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.Sheet.Range("C4").Select()
@@ -238,7 +238,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J44_J49_RightClickShowsTheMatrixCommandsAndTracesTheSource()
+    Public Sub RightClickShowsTheMatrixCommandsAndTracesTheSource()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             Dim lButtons As List(Of Microsoft.Office.Core.CommandBarButton) = RightClick(w, "B3")
@@ -251,7 +251,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J44_APlainCellsMenuHasNoEmptyEntry()
+    Public Sub APlainCellsMenuHasNoEmptyEntry()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             Assert.NotEmpty(RightClick(w, "A3"))
@@ -261,7 +261,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J45_ShortTextWritesTextFormulasBesideTheKeys()
+    Public Sub ShortTextWritesTextFormulasBesideTheKeys()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             MenuButton(RightClick(w, "B3:B5"), "@ShortText").Execute()
@@ -270,7 +270,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J50_AssignACharacteristicNamesTheRange()
+    Public Sub AssignACharacteristicNamesTheRange()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.Sheet.Range("F3").Value = "001"
@@ -282,7 +282,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J50_AssigningACharacteristicThatDependsOnAnotherAsksForItsValue()
+    Public Sub AssigningACharacteristicThatDependsOnAnotherAsksForItsValue()
         Using w As New Workbench()
             Dim lHeader As BelriRen.CMatrixHeader = w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "000"}, {"COAREA", "1000"}, {"KEYFIG", "AMOUNT"}, {"COSTCENTER", "4712"}, {"ACCOUNT", "430000"}})
             w.Sheet.Range("B6").Value = "4711"
@@ -309,7 +309,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J42_J43_AJobDefinedInTheManagerRunsForEachValue()
+    Public Sub AJobDefinedInTheManagerRunsForEachValue()
         Using w As New Workbench()
             w.Sheet.Range("F1").Value = "000"
             w.Sheet.Range("C2").Value = "430000"
@@ -351,7 +351,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J43_AnUnknownJobIsReported()
+    Public Sub AnUnknownJobIsReported()
         Using w As New Workbench()
             LogOn(w)
             Dim lMessage As String = Nothing
@@ -365,7 +365,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J59_J58_AnOvertypedSapCellIsRepaired()
+    Public Sub AnOvertypedSapCellIsRepaired()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             Dim lCell As Excel.Range = w.Sheet.Range("B4")
@@ -377,7 +377,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J60_ActivatingASheetPurgesMatricesOfDeletedSheets()
+    Public Sub ActivatingASheetPurgesMatricesOfDeletedSheets()
         Using w As New Workbench()
             Dim lFirst As Excel.Worksheet = w.Sheet
             Dim lSecond As Excel.Worksheet = CType(w.Session.Workbook.Worksheets.Add(), Excel.Worksheet)
@@ -392,7 +392,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J67_AboutShowsTheLibraryVersion()
+    Public Sub AboutShowsTheLibraryVersion()
         Using w As New Workbench()
             Dim lText As String = Nothing
             w.Answer("frmAbout", Sub(f)
@@ -419,7 +419,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J46_GroupAndUngroupTheHierarchyFromTheMenu()
+    Public Sub GroupAndUngroupTheHierarchyFromTheMenu()
         Using w As New Workbench()
             ' Summaries below (Excel's default): the nodes follow their children.
             NewHierarchyMatrix(w, False)
@@ -431,7 +431,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J46_GroupingAgainRebuildsTheLevelsWhenTheTopNodeComesFirst()
+    Public Sub GroupingAgainRebuildsTheLevelsWhenTheTopNodeComesFirst()
         Using w As New Workbench()
             NewHierarchyMatrix(w, True)
             ' Summaries above, as frmValue sets them for a hierarchy written with its nodes first.
@@ -445,7 +445,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J47_HierarchyFormulaSumsTheChildrenOfEachNode()
+    Public Sub HierarchyFormulaSumsTheChildrenOfEachNode()
         Using w As New Workbench()
             NewHierarchyMatrix(w, True)
             MenuButton(RightClick(w, "B3:B7"), "Hierarchy@", BelriRen.Declaration.R3Text("M23")).Execute()
@@ -461,7 +461,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J48_F4FromTheMenuReplacesTheCellsValue()
+    Public Sub F4FromTheMenuReplacesTheCellsValue()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             ValueTests.Choose(w, {"4713"})
@@ -476,7 +476,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J48_F4HierarchiesOnAHierarchyNodeWritesTheChosenHierarchy()
+    Public Sub F4HierarchiesOnAHierarchyNodeWritesTheChosenHierarchy()
         Using w As New Workbench()
             NewHierarchyMatrix(w, True)
             Dim lErrors As New List(Of String)
@@ -497,7 +497,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J51_AssignGloballyNamesTheRangeForEachMatrixOfTheAspect()
+    Public Sub AssignGloballyNamesTheRangeForEachMatrixOfTheAspect()
         Using w As New Workbench()
             w.NewCostCentreMatrix()
             w.NewMatrix("A10", "CS", New Dictionary(Of String, String) From {{"VERSION", "100"}, {"COAREA", "1000"}, {"KEYFIG", "QUANTITY"}, {"COSTCENTER", "4711"}, {"ACCOUNT", "430000"}})
@@ -515,7 +515,7 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
-    Public Sub J52_StartupRunsTheWorkbooksAutoOpenMacro()
+    Public Sub StartupRunsTheWorkbooksAutoOpenMacro()
         Dim lMacros As New CustomerMacros()
         Using w As New Workbench(aMacros:=lMacros)
             Assert.Equal("sap_customer_auto_open", lMacros.Ran.First())
