@@ -38,8 +38,8 @@ Namespace Microsoft.Office.Interop.Excel
         Public Locked As Boolean = True
         Public Color As Object
         Public ColorIndex As Object = -4142
-        Public HAlign As Object = 1
-        Public VAlign As Object = -4107
+        Public HAlign As Object = CInt(XlHAlign.xlHAlignGeneral)
+        Public VAlign As Object = CInt(XlVAlign.xlVAlignBottom)
         Public Validation As String
         Public Comment As String
         Public Refs As List(Of Range)

@@ -336,7 +336,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property HorizontalAlignment As Object
             Get
                 Dim c As CCell = FirstCell(False)
-                Return If(c Is Nothing, 1, c.HAlign)
+                Return If(c Is Nothing, CInt(XlHAlign.xlHAlignGeneral), c.HAlign)
             End Get
             Set(value As Object)
                 ForEachCell(Sub(c) c.HAlign = value, True)
@@ -346,7 +346,7 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property VerticalAlignment As Object
             Get
                 Dim c As CCell = FirstCell(False)
-                Return If(c Is Nothing, -4107, c.VAlign)
+                Return If(c Is Nothing, CInt(XlVAlign.xlVAlignBottom), c.VAlign)
             End Get
             Set(value As Object)
                 ForEachCell(Sub(c) c.VAlign = value, True)
@@ -514,7 +514,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Function ClearFormats() As Object
             ForEachCell(Sub(c)
-                            c.NumberFormat = "General" : c.Style = "Normal" : c.Locked = True : c.Color = Nothing : c.ColorIndex = -4142 : c.HAlign = 1 : c.VAlign = -4107
+                            c.NumberFormat = "General" : c.Style = "Normal" : c.Locked = True : c.Color = Nothing : c.ColorIndex = -4142 : c.HAlign = CInt(XlHAlign.xlHAlignGeneral) : c.VAlign = CInt(XlVAlign.xlVAlignBottom)
                         End Sub, False)
             Return True
         End Function
