@@ -159,22 +159,14 @@ Partial Public NotInheritable Class ThisWorkbook
         If aIsLock Then
             'Sperrinfos besorgen
             Dim lDocuInst As SAPConsBase.CDocuInstance = Globals.ThisWorkbook.SAPConnection.Documentation()
-            ' LockInfo is filled only when no sheet is already protected, the case in which
-            ' LockWorkbook returns early.
-            Dim lIsAnySheetProtected As Boolean = False
-            For Each lSheet As Excel.Worksheet In Worksheets
-                If lSheet.ProtectContents Then
-                    lIsAnySheetProtected = True
-                End If
-            Next
-            If Not lIsAnySheetProtected Then
+            ' LockInfo is filled only when the workbook was locked, not when LockWorkbook
+            ' returns early over an already protected sheet.
+            'lock me
+            If LockWorkbook(aPassword) Then
                 Globals.ThisWorkbook.LockInfo.Released = DateTime.Now
                 Globals.ThisWorkbook.LockInfo.User = lDocuInst.User
                 Globals.ThisWorkbook.LockInfo.Database = lDocuInst.Database
             End If
-
-            'lock me
-            LockWorkbook(aPassword)
         Else 'unprotect
             UnlockWorkbook(aPassword)
         End If
@@ -254,15 +246,16 @@ Partial Public NotInheritable Class ThisWorkbook
 
     ''' <Summary>
     '''   Sperrt das Tabbook. Hier geht es vor allem um die Sperrung der mit Ds gefüllten Tabellenblätter mit Paßwort. 
+    '''   False when an already protected sheet cancels the lock.
     ''' </Summary>
-    Friend Sub LockWorkbook(Optional ByVal aPassword As String = "")
+    Friend Function LockWorkbook(Optional ByVal aPassword As String = "") As Boolean
         'prüft die Zustände der Blätter auf erkennbar gesperrte Blätter
         For Each lSheet As Excel.Worksheet In Worksheets
             ' A single already protected sheet cancels the whole lock before any sheet or data
             ' area is changed.
             If lSheet.ProtectContents Then
                 System.Windows.Forms.MessageBox.Show(R3Message("PTD", lSheet.Name), R3Text("SAX"), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
-                Return
+                Return False
             End If
         Next
 
@@ -303,8 +296,8 @@ Partial Public NotInheritable Class ThisWorkbook
         Finally
             UnFreezeExcel()
         End Try
-
-    End Sub
+        Return True
+    End Function
 
 
     ''' <Summary>

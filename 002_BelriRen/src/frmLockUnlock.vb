@@ -113,13 +113,15 @@ Friend Class frmLockUnlock
                     MessageBox.Show(R3Text("PNE", Nothing), R3Text("SAX", Nothing), MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                     Me.DialogResult = System.Windows.Forms.DialogResult.None
                 Else
-                    ' The lock record is written before LockWorkbook is called. Its date is
-                    ' m_Date, taken when Initialize ran, not the moment the button was clicked.
-                    Globals.ThisWorkbook.LockInfo.Released = m_Date
-                    Globals.ThisWorkbook.LockInfo.User = m_User
-                    Globals.ThisWorkbook.LockInfo.Database = m_Database
-                    Globals.ThisWorkbook.LockInfo.Comment = txtBoxComment.Text
-                    Globals.ThisWorkbook.LockWorkbook(txtPwd1.Text)
+                    ' The lock record is written only when LockWorkbook locked the workbook. Its
+                    ' date is m_Date, taken when Initialize ran, not the moment the button was
+                    ' clicked.
+                    If Globals.ThisWorkbook.LockWorkbook(txtPwd1.Text) Then
+                        Globals.ThisWorkbook.LockInfo.Released = m_Date
+                        Globals.ThisWorkbook.LockInfo.User = m_User
+                        Globals.ThisWorkbook.LockInfo.Database = m_Database
+                        Globals.ThisWorkbook.LockInfo.Comment = txtBoxComment.Text
+                    End If
                     Initialize()
                 End If
             End If

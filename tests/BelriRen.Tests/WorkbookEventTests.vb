@@ -85,6 +85,15 @@ Public Class WorkbookEventTests
             Assert.True(lOpenAfter)
             Assert.False(w.Workbook.HasMyPassword)
             Assert.False(w.Sheet.ProtectContents)
+
+            ' A sheet the user protected cancels the lock, and no lock record is written.
+            w.Sheet.Protect("own")
+            LockDialog(w, "secret")
+            w.Answer("MessageBoxForm", Sub(f) f.Close())
+            w.Ribbon.btnSecurityLockUnlock.PerformClick()
+            Assert.Empty(w.Unanswered)
+            Assert.False(w.Workbook.HasMyPassword)
+            Assert.True(String.IsNullOrEmpty(w.Workbook.LockInfo.User))
         End Using
     End Sub
 
