@@ -260,9 +260,9 @@ Friend Class frmUndo
                                     CheckAttribute(lCharXml.IsDynamic, lChar.IsDynamic, Declaration.R3Text("DBL") & ": " & lChar.CharDesc, lCharNode)
                                 End If
 
-                                ' Any characteristic with both an id and a value marks the group
-                                ' as a change, even when no value differs.
-                                If (Not String.IsNullOrEmpty(lChar.CharId) AndAlso Not String.IsNullOrEmpty(lChar.Value)) Then
+                                ' A characteristic with an id and a value that the backup lacks is
+                                ' listed as deleted, as undoing restores the backup without it.
+                                If lCharXml Is Nothing AndAlso (Not String.IsNullOrEmpty(lChar.CharId) AndAlso Not String.IsNullOrEmpty(lChar.Value)) Then
                                     Dim lCharIdNode As TreeNode = lCharNode.Nodes.Add(String.Empty, lChar.CharId, IMG_SHEET_NODE, IMG_SHEET_NODE)
                                     lCharIdNode.Nodes.Add(String.Empty, Declaration.R3Text("DLD"), IMG_SHEET_NODE, IMG_SHEET_NODE)
 

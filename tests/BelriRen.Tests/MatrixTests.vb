@@ -328,7 +328,14 @@ Public Class MatrixTests
             lFile = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "released.xlsx")
             CType(w.Workbook.InnerObject, Excel.Workbook).SaveAs(lFile)
         End Using
+        ' A matrix as it was released offers nothing to undo.
         Using w As New Workbench(lFile)
+            w.Answer("frmUndo", Sub(f) Workbench.Press(f, "cmdOK"))
+            w.LogonDemo()
+            Assert.Equal({"frmUndo"}, w.Unanswered)
+        End Using
+        Using w As New Workbench(lFile)
+            w.Workbook.MatrixHeaders.GetMatrixHeader(w.Sheet.CodeName, "Matrix1").ScalingFactor += 3
             Dim lTree As String = Nothing
             Dim lCanAccept As Boolean = True
             w.Answer("frmUndo", Sub(f)
