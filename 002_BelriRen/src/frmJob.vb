@@ -556,10 +556,13 @@ Friend Class frmJob
       m_CharId = m_Options.SelectedCharacteristic.CharId
       Static s_CharId As String
       Static s_UsageType As UsageType
-      ' Values are reloaded only when the characteristic or usage type changed, or when the list
-      ' is empty. s_UsageType is updated only after a successful fetch. A failed or skipped fetch
-      ' therefore forces a reload next time.
+      Static s_Dependencies As String
+      Dim lDependencies As String = String.Join(",", Enumerable.Range(0, m_CboDependencies.Count).Select(Function(i) m_Options.GetSelectedDependency(i)))
+      ' Values are reloaded only when the characteristic, a dependency value or the usage type
+      ' changed, or when the list is empty. s_UsageType is updated only after a successful fetch.
+      ' A failed or skipped fetch therefore forces a reload next time.
       If String.Compare(s_CharId, m_CharId, StringComparison.InvariantCulture) = 0 AndAlso
+         String.Compare(s_Dependencies, lDependencies, StringComparison.InvariantCulture) = 0 AndAlso
          ((optSingleValues.Checked AndAlso s_UsageType = UsageType.SingleValue) OrElse
           (optSets.Checked AndAlso s_UsageType = UsageType.Set) OrElse
           (optHierarchy.Checked AndAlso s_UsageType = UsageType.Hierarchy) OrElse
@@ -570,6 +573,7 @@ Friend Class frmJob
       End If
 
       s_CharId = m_CharId
+      s_Dependencies = lDependencies
 
       m_ValueDataCollection.Clear()
 
@@ -663,6 +667,7 @@ Friend Class frmJob
       End If
 
         inpTarget.Text = String.Empty
+        inpTarget.Tag = String.Empty
 
         ' When the characteristic's Value is a referenced range of exactly one cell, that cell is
         ' the job target. inpTarget.Tag keeps the reference for saving. The text shows only the A1
@@ -889,6 +894,8 @@ Friend Class frmJob
         Exit Sub
       End If
 
+      ' Leave comes before validation writes the pick through the binding, so it is taken here.
+      m_Options.SetSelectedDependency(m_CboDependencies.IndexOf(lCbo), CStr(lCbo.SelectedValue))
       GetCharValues()
     Catch ex As Exception
       m_Log.Error("cboDependency_SelectedIndexChanged", ex)
@@ -945,6 +952,7 @@ Friend Class frmJob
             End If
 
             m_ValueDataCollection.Insert(lPosition, New CValueData() With {.ValueId = lValueId, .ValueDesc = lItem.Description})
+            lPosition += 1
           End If
         Next
         m_ValueDataCollection.RemoveAt(lPosition)
@@ -1003,7 +1011,7 @@ Friend Class frmJob
           If String.IsNullOrEmpty(lSelectedValue.ValueId) Then
             m_LblDependencies(lIndex).Tag = lDependency
           Else
-            m_LblDependencies(lIndex).Tag = lSelectedValue.ValueId
+            m_LblDependencies(lIndex).Tag = lSelectedValue.CharId
           End If
           m_LblDependencies(lIndex).Text = Globals.ThisWorkbook.LocalCache.GetText(String.Empty, CStr(m_LblDependencies(lIndex).Tag), TextType.Description, String.Empty)
 
@@ -1050,6 +1058,8 @@ Friend Class frmJob
                     m_dependencyCharacteristics(lIndex).Add(New CLookupData(Of String, String)() With {.Key = lValue.ValueId, .Value = lValue.ValueId})
                   End If
                 Next
+                ' The refilled list shows the value chosen before.
+                m_CboDependencies(lIndex).SelectedValue = If(m_Options.GetSelectedDependency(lIndex), String.Empty)
               Else
                 Dim lValueId As String = Globals.ThisWorkbook.GetAppRangeValue(lCharacteristicId)
                 m_dependencyCharacteristics(lIndex).Add(New CLookupData(Of String, String)() With {.Key = lValueId, .Value = lValueId})
@@ -1084,6 +1094,7 @@ Friend Class frmJob
                 m_dependencyCharacteristics(lIndex).Add(New CLookupData(Of String, String)() With {.Key = lValue.ValueId, .Value = lValue.ValueId})
               End If
             Next
+            m_CboDependencies(lIndex).SelectedValue = If(m_Options.GetSelectedDependency(lIndex), String.Empty)
             ' With no value in the header, the user must pick one. Focus moves to that combo.
             m_CboDependencies(lIndex).Focus()
           End If

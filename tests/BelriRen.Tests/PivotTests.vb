@@ -48,7 +48,7 @@ Public Class PivotTests
         Raise(lCombo, "OnSelectionChangeCommitted", EventArgs.Empty)
     End Sub
 
-    Private Shared Sub Raise(aControl As Control, aMethod As String, aArgs As EventArgs)
+    Friend Shared Sub Raise(aControl As Control, aMethod As String, aArgs As EventArgs)
         aControl.GetType().GetMethod(aMethod, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {aArgs.GetType()}, Nothing).Invoke(aControl, {aArgs})
     End Sub
 

@@ -360,6 +360,78 @@ Public Class WorkbookEventTests
     End Sub
 
     <Fact>
+    Public Sub AJobForADependentCharacteristicTakesItsValuesFromTheChosenDependency()
+        Using w As New Workbench()
+            ' Area 1000 gets six cost centres more, so that its nine values are listed in groups of two.
+            Dim lData As XElement = XElement.Load(SAPConsBase.CSapSystem.DefaultDataSetFile)
+            lData.Elements("Char").Single(Function(c) CStr(c.Attribute("id")) = "COSTCENTER").Add(Enumerable.Range(4801, 6).Select(Function(i) New XElement("Value", New XAttribute("id", i), New XAttribute("compound", "1000"))))
+            Dim lFile As String = IO.Path.Combine(Environment.GetEnvironmentVariable("BELRIREN_HOME"), "data.xml")
+            lData.Save(lFile)
+            w.Session.RunMacro("Logon", "MS Access", "DEMO", "demo", lFile)
+            Dim lOptions As SAPConsBase.Configuration.COptionsConfigSection = SAPConsBase.Configuration.CSettings.LoadOptionsSettings()
+            lOptions.MaxListLength.Value = 2
+            lOptions.CurrentConfiguration.Save(Configuration.ConfigurationSaveMode.Minimal)
+            w.Sheet.Range("F1").Value = "000"
+            w.Sheet.Range("C2").Value = "430000"
+            w.Sheet.Range("D3").Value = "1000"
+            w.Sheet.Range("D4").Value = "2000"
+            w.Sheet.Range("B3").Formula = New BelriRen.CSapCellFormula With {.CharId = "COSTCENTER", .ValueId = "4711", .CompoundChar = "1000", .CompCharId = "COAREA"}.BuildFormula()
+            w.Sheet.Range("B4").Formula = New BelriRen.CSapCellFormula With {.CharId = "COSTCENTER", .ValueId = "5100", .CompoundChar = "2000", .CompCharId = "COAREA"}.BuildFormula()
+            w.NewMatrix("A1", "CS", New Dictionary(Of String, String) From {{"VERSION", "=F1"}, {"COAREA", "=D3:D4"}, {"KEYFIG", "AMOUNT"}, {"PERIOD", "001"}, {"COSTCENTER", "=B3:B4"}, {"ACCOUNT", "=C2"}})
+            w.Session.RunMacro("JobManager")
+            Dim lManager As Form = OpenForm(Of BelriRen.frmJobManager)()
+            Dim lShown As New List(Of String)
+            Dim lRows As Func(Of Form, String) = Function(f) String.Join(",", Workbench.Find(Of DataGridView)(f, "gridValues").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+            Dim lChoose As Action(Of Form, String) = Sub(f, aCharId)
+                                                        Dim lChars As ComboBox = Workbench.Find(Of ComboBox)(f, "cboChar")
+                                                        lChars.SelectedIndex = lChars.Items.Cast(Of BelriRen.CLookupData(Of BelriRen.CCharacteristic, String))().ToList().FindIndex(Function(i) i.Key.CharId = aCharId)
+                                                        f.ValidateChildren()
+                                                        Workbench.Press(f, "cmdNext")
+                                                    End Sub
+            w.Answer("frmJob ", Sub(f)
+                                    ' The single cell F1 of VERSION is its target; COSTCENTER, chosen instead, has none.
+                                    lChoose(f, "VERSION")
+                                    Workbench.Press(f, "cmdBack")
+                                    lChoose(f, "COSTCENTER")
+                                    ' The user picks an area and leaves the list, then picks another.
+                                    Dim lArea As ComboBox = Workbench.Find(Of ComboBox)(f, "_cboDependency_0")
+                                    For Each lAreaId As String In {"2000", "1000"}
+                                        lArea.SelectedValue = lAreaId
+                                        Workbench.Raise(lArea, "OnLeave")
+                                        lShown.Add(lRows(f))
+                                    Next
+                                    ' The first group row opens into its two values, and both are chosen.
+                                    Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridValues")
+                                    lGrid.CurrentCell = lGrid.Rows(0).Cells(0)
+                                    PivotTests.Raise(lGrid, "OnCellClick", New DataGridViewCellEventArgs(0, 0))
+                                    lShown.Add(lRows(f))
+                                    lGrid.ClearSelection()
+                                    lGrid.Rows(0).Selected = True
+                                    lGrid.Rows(1).Selected = True
+                                    Workbench.Press(f, "cmdNext")
+                                    Workbench.Press(f, "cmdNext")
+                                    Workbench.Press(f, "cmdNext")
+                                End Sub)
+            Workbench.Press(lManager, "cmdNew")
+            Assert.Empty(w.Unanswered)
+            Assert.Equal({"5100", "4711,4713,4802,4804,4806", "4711,4712,4713,4802,4804,4806"}, lShown)
+            Dim lJob As BelriRen.CJob = w.Workbook.JobCollection.Jobs.Single()
+            Assert.Equal("", lJob.Target)
+            Assert.Equal({"COAREA 1000"}, lJob.Dependencies.Select(Function(d) d.CharId & " " & d.ValueId))
+            Assert.Equal({"4711", "4712"}, lJob.ValueIds.OrderBy(Function(v) v))
+            ' Editing the job lists the values of the area it was saved with.
+            w.Answer("frmJob ", Sub(f)
+                                    Workbench.Press(f, "cmdNext")
+                                    lShown.Add(lRows(f))
+                                    Workbench.Press(f, "cmdCancel")
+                                End Sub)
+            Workbench.Press(lManager, "cmdEdit")
+            Assert.Empty(w.Unanswered)
+            Assert.Equal("4711,4713,4802,4804,4806", lShown.Last())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownJobIsReported()
         Using w As New Workbench()
             LogOn(w)
