@@ -317,6 +317,14 @@ Public Class WorkbookEventTests
         End Using
     End Sub
 
+    ''' <summary>Chooses the job's characteristic on the wizard's first page and goes on to its values.</summary>
+    Private Shared Sub ChooseCharacteristic(f As Form, aCharId As String)
+        Dim lChars As ComboBox = Workbench.Find(Of ComboBox)(f, "cboChar")
+        lChars.SelectedIndex = lChars.Items.Cast(Of BelriRen.CLookupData(Of BelriRen.CCharacteristic, String))().ToList().FindIndex(Function(i) i.Key.CharId = aCharId)
+        f.ValidateChildren()
+        Workbench.Press(f, "cmdNext")
+    End Sub
+
     <Fact>
     Public Sub AJobDefinedInTheManagerRunsForEachValue()
         Using w As New Workbench()
@@ -329,10 +337,7 @@ Public Class WorkbookEventTests
             w.Session.RunMacro("JobManager")
             Dim lManager As Form = OpenForm(Of BelriRen.frmJobManager)()
             w.Answer("frmJob ", Sub(f)
-                                    Dim lChars As ComboBox = Workbench.Find(Of ComboBox)(f, "cboChar")
-                                    lChars.SelectedIndex = lChars.Items.Cast(Of BelriRen.CLookupData(Of BelriRen.CCharacteristic, String))().ToList().FindIndex(Function(i) i.Key.CharId = "VERSION")
-                                    f.ValidateChildren()
-                                    Workbench.Press(f, "cmdNext")
+                                    ChooseCharacteristic(f, "VERSION")
                                     Dim lGrid As DataGridView = Workbench.Find(Of DataGridView)(f, "gridValues")
                                     For Each lRow As DataGridViewRow In lGrid.Rows
                                         lRow.Selected = True
@@ -382,17 +387,11 @@ Public Class WorkbookEventTests
             Dim lManager As Form = OpenForm(Of BelriRen.frmJobManager)()
             Dim lShown As New List(Of String)
             Dim lRows As Func(Of Form, String) = Function(f) String.Join(",", Workbench.Find(Of DataGridView)(f, "gridValues").Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
-            Dim lChoose As Action(Of Form, String) = Sub(f, aCharId)
-                                                        Dim lChars As ComboBox = Workbench.Find(Of ComboBox)(f, "cboChar")
-                                                        lChars.SelectedIndex = lChars.Items.Cast(Of BelriRen.CLookupData(Of BelriRen.CCharacteristic, String))().ToList().FindIndex(Function(i) i.Key.CharId = aCharId)
-                                                        f.ValidateChildren()
-                                                        Workbench.Press(f, "cmdNext")
-                                                    End Sub
             w.Answer("frmJob ", Sub(f)
                                     ' The single cell F1 of VERSION is its target; COSTCENTER, chosen instead, has none.
-                                    lChoose(f, "VERSION")
+                                    ChooseCharacteristic(f, "VERSION")
                                     Workbench.Press(f, "cmdBack")
-                                    lChoose(f, "COSTCENTER")
+                                    ChooseCharacteristic(f, "COSTCENTER")
                                     ' The user picks an area and leaves the list, then picks another.
                                     Dim lArea As ComboBox = Workbench.Find(Of ComboBox)(f, "_cboDependency_0")
                                     For Each lAreaId As String In {"2000", "1000"}
